@@ -353,7 +353,7 @@ Public Class ClockClass
     If Paused Then
       ' Back-dates the start so CurTime resumes at lSetTime: 8 beats at 120 BPM sets sTime to
       ' Timer minus 4 seconds.
-      sTime = Timer - (lSetTime / beatsPerSecond)
+      sTime = DateAndTime.Timer - (lSetTime / beatsPerSecond)
       Paused = False
     End If
 
@@ -371,7 +371,7 @@ Public Class ClockClass
 
     lSetTime = NewTime
     If Paused = False Then
-      sTime = Timer - (lSetTime / beatsPerSecond)
+      sTime = DateAndTime.Timer - (lSetTime / beatsPerSecond)
     End If
 
   End Sub
@@ -380,7 +380,7 @@ Public Class ClockClass
     Get
       If Paused Then Return lSetTime
       Dim t As Double
-      t = Timer
+      t = DateAndTime.Timer
 
       ' Timer counts seconds since midnight and restarts at 0. Shifting sTime back a day keeps
       ' the difference: sTime 86390 and t 5 give 15 seconds.

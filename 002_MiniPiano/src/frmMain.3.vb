@@ -146,7 +146,7 @@ Partial Public Class frmMain
                 wNewMenuItem = New MenuItem(wCaption)
                 'add submenus
                 For y As Integer = 0 To 11
-                    wNewSubMenuItem = New MenuItem(Global_Notes(y), New EventHandler(AddressOf mnuChordEventHandler))
+                    wNewSubMenuItem = New MenuItem(Global_Notes(y), mnuChordEventHandler)
                     ' Str pads non-negative numbers with a leading space, so chord type 3 and note
                     ' 5 give the tag " 3: 5"; whatever reads the tag must trim both parts.
                     wNewSubMenuItem.Tag = Str(N) & ":" & Str(y)
@@ -237,7 +237,7 @@ Partial Public Class frmMain
             project = ActiveProject
 
             'Display project information in the toolbar controls
-            LabelTimePos.Text = Get_MMSS_Caption(.Clock.CurTimeSECS, False)
+            LabelTimePos.Text = Util_Class.Get_MMSS_Caption(.Clock.CurTimeSECS, False)
 
             ' TrackBar throws if the value is outside its Minimum to Maximum range, so
             ' MasterVolume must fall inside that range.
@@ -408,7 +408,7 @@ Partial Public Class frmMain
         For K As Integer = 0 To 255
             Dim wKeyEvent As Object = wKey.GetKeyEvent(K)
             wProject.KeyboardSetup.CfgSetEvent(K, wKeyEvent)
-            If GetEventType(wKeyEvent) = EventTypeEnum.Note Then
+            If Util_EventsClass.GetEventType(wKeyEvent) = Util_EventsClass.EventTypeEnum.Note Then
                 With CType(wProject.KeyboardSetup.GetKeyEvent(K), ChEvent_Note_Class)
                     PianoLayoutCtrl.SetKeyCaption(.MidiNoteN, KeyboardInputClass.GetKeyCaption(K))
                 End With
