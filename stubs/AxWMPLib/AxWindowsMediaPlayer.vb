@@ -32,12 +32,12 @@ Namespace AxWMPLib
 
         Private wURL As String = ""
         Private wPlayState As WMPLib.WMPPlayState = WMPLib.WMPPlayState.wmppsUndefined
-        Private wControls As Controls
+        Private wControls As PlayerControls
 
         Public Event PositionChange As _WMPOCXEvents_PositionChangeEventHandler
 
         Public Sub New()
-            wControls = New Controls(Me)
+            wControls = New PlayerControls(Me)
             BackColor = Drawing.Color.Black
         End Sub
 
@@ -60,7 +60,7 @@ Namespace AxWMPLib
             End Get
         End Property
 
-        Public ReadOnly Property Ctlcontrols As Controls
+        Public ReadOnly Property Ctlcontrols As PlayerControls
             Get
                 Return wControls
             End Get
@@ -72,7 +72,7 @@ Namespace AxWMPLib
         Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
-        Public Class Controls
+        Public Class PlayerControls
             Private Owner As AxWindowsMediaPlayer
             Private Clock As New Stopwatch
             Private BasePosition As Double

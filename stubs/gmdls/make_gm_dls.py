@@ -4,8 +4,7 @@
 drum kit (drum flag, program 0, a short decaying noise). Standard library only; run it here."""
 import math, os, random, struct
 
-RATE = 22050
-PERIOD = 84  # samples per cycle: 262.5 Hz, tuned down 6 cents to middle C below
+PERIOD = 84  # tone samples per cycle at 11025 Hz: 131.25 Hz, tuned down 6 cents to C3 (note 48)
 
 
 def chunk(cid, data):
@@ -32,8 +31,8 @@ def instrument(bank, program, table_index, wsmp_chunk, name):
                lst(b'lrgn', rgn), info(name))
 
 
-def wave(samples, wsmp_chunk, name):
-    fmt = struct.pack('<HHIIHH', 1, 1, RATE, RATE * 2, 2, 16)
+def wave(rate, samples, wsmp_chunk, name):
+    fmt = struct.pack('<HHIIHH', 1, 1, rate, rate * 2, 2, 16)
     data = struct.pack('<%dh' % len(samples), *samples)
     return lst(b'wave', chunk(b'fmt ', fmt), wsmp_chunk, chunk(b'data', data), info(name))
 
@@ -45,13 +44,13 @@ def main():
         x = 2 * math.pi * i / PERIOD
         env = min(1.0, i / 200.0)
         tone.append(int(12000 * env * (math.sin(x) + 0.3 * math.sin(2 * x) + 0.15 * math.sin(3 * x))))
-    tone_wsmp = wsmp(60, -6, (PERIOD * 4, PERIOD * 20))
-    # Drum: 0.1 s of noise decaying exponentially, not looped.
+    tone_wsmp = wsmp(48, -6, (PERIOD * 4, PERIOD * 20))
+    # Drum: 0.1 s (22050 Hz) of noise decaying exponentially, not looped.
     rnd = random.Random(1)
-    drum = [int(16000 * math.exp(-i / 400.0) * (rnd.random() * 2 - 1)) for i in range(RATE // 10)]
-    drum_wsmp = wsmp(60, 0)
+    drum = [int(16000 * math.exp(-i / 400.0) * (rnd.random() * 2 - 1)) for i in range(2205)]
+    drum_wsmp = wsmp(48, 0)
 
-    waves = [wave(tone, tone_wsmp, 'Tone'), wave(drum, drum_wsmp, 'Noise')]
+    waves = [wave(11025, tone, tone_wsmp, 'Tone'), wave(22050, drum, drum_wsmp, 'Noise')]
     offsets, pos = [], 0  # cues: offsets of each wave LIST from the start of the wvpl data
     for w in waves:
         offsets.append(pos)

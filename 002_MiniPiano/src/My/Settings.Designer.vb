@@ -82,7 +82,7 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("d:\program\little piano\data\patterns\drums")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("{AppEXE}\data\patterns\drums")>  _
         Public Property DrumsPatternsPath() As String
             Get
                 Return CType(Me("DrumsPatternsPath"),String)

@@ -1,0 +1,58 @@
+Imports System.Windows.Forms
+
+Public Class KeyboardMidiTests
+
+    <Fact>
+    Public Sub KeyMessagesGiveOnePressAndOneReleaseByScanCode()
+        Dim k As New KeyboardInputClass
+        Dim wEvents As New List(Of String)
+        AddHandler k.KeyPressed, Sub(n) wEvents.Add("+" & n)
+        AddHandler k.KeyReleased, Sub(n) wEvents.Add("-" & n)
+        Dim f As IMessageFilter = k
+        Dim Send = Function(msg As Integer, vk As Integer) f.PreFilterMessage(Message.Create(IntPtr.Zero, msg, New IntPtr(vk), IntPtr.Zero))
+        ' Q, its auto-repeat, Up arrow (extended key), F10 as a system key; the messages pass on.
+        Assert.False(Send(&H100, &H51))
+        Send(&H100, &H51) : Send(&H100, &H26) : Send(&H104, &H79)
+        Dim wState(255) As Byte
+        k.GetKeysState(wState)
+        Assert.True(wState(16) <> 0 AndAlso wState(200) <> 0 AndAlso wState(68) <> 0)
+        Send(&H101, &H51) : Send(&H101, &H26) : Send(&H105, &H79)
+        Assert.Equal("+16 +200 +68 -16 -200 -68", String.Join(" ", wEvents))
+        k.GetKeysState(wState)
+        Assert.Equal(0, wState(16))
+    End Sub
+
+    <Fact>
+    Public Sub NotesAndPatchesReachTheDeviceScaledByMasterVolume()
+        Dim wLog As String = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("WINMM_LOG", wLog)
+        Dim m As New MidiApiClass With {.MasterVolume = 50}
+        Try
+            Assert.True(m.OpenDevice())
+            m.NoteOn(2, 60, 100)
+            m.NoteOff(2, 60, 100)
+            ' On the percussion channel the list index 4 (TR-808) is sent as the kit's program 25.
+            m.SetChannelPatch(9, 4)
+            m.SetChannelPatch(0, 4)
+        Finally
+            m.CloseDevice()
+            Environment.SetEnvironmentVariable("WINMM_LOG", Nothing)
+        End Try
+        Assert.Equal(New String() {"92 3C 32", "82 3C 64", "C9 19", "C0 04"}, File.ReadAllLines(wLog))
+        File.Delete(wLog)
+    End Sub
+
+    <Fact>
+    Public Sub InstrumentListsAreGeneralMidiProgramsOrDrumKits()
+        Dim m As New MidiApiClass
+        Dim wList() As MidiApiClass.Midi_PatchList_Struct = Nothing
+        m.GetInstrumentList(False, wList)
+        Assert.Equal(128, wList.Length)
+        Assert.Equal("Gunshot", wList(127).PatchName)
+        m.GetInstrumentList(True, wList)
+        Assert.Equal(9, wList.Length)
+        Assert.Equal("Acoustic Grand Piano", m.GetPatchCaption(False, 0))
+        Assert.Equal("TR-808", m.GetPatchCaption(True, 4))
+        Assert.Equal("", m.GetPatchCaption(True, 9))
+    End Sub
+End Class
