@@ -35,7 +35,7 @@ Public Class MidiApiClass
     Private Shared ReadOnly DrumKitNames() As String = Split("Standard|Room|Power|Electronic|TR-808|Jazz|Brush|Orchestra|SFX", "|")
     ''' <summary>
     ''' Program number of each kit in DrumKitNames. A percussion channel's PatchN is the list
-    ''' index, so SetChannelPatch sends the kit's program number on MIDI channel 9.
+    ''' index, so GetProgramN gives the kit's program number on MIDI channel 9.
     ''' </summary>
     Friend Shared ReadOnly DrumKitPrograms() As Integer = {0, 8, 16, 24, 25, 32, 40, 48, 56}
 
@@ -66,11 +66,18 @@ Public Class MidiApiClass
     End Sub
 
     Public Sub SetChannelPatch(ByVal MidiChannelN As Integer, ByVal PatchN As Integer)
-        If MidiChannelN = 9 AndAlso PatchN >= 0 AndAlso PatchN < DrumKitPrograms.Length Then PatchN = DrumKitPrograms(PatchN)
         SyncLock MidiLock
-            MidiSetChannelPatch(MidiChannelN, PatchN)
+            MidiSetChannelPatch(MidiChannelN, GetProgramN(MidiChannelN, PatchN))
         End SyncLock
     End Sub
+
+    ''' <summary>
+    ''' The program number sent for a channel's PatchN: the kit's program on MIDI channel 9.
+    ''' </summary>
+    Friend Shared Function GetProgramN(ByVal MidiChannelN As Integer, ByVal PatchN As Integer) As Integer
+        If MidiChannelN = 9 AndAlso PatchN >= 0 AndAlso PatchN < DrumKitPrograms.Length Then Return DrumKitPrograms(PatchN)
+        Return PatchN
+    End Function
 
     Public Sub SetChannelVolume(ByVal MidiChannelN As Integer, ByVal Volume As Integer)
         SyncLock MidiLock

@@ -367,7 +367,7 @@ Public Class ProjectClass
             wMidi.AddNewTrack()
             With wMidi.CurrentTrack
                 ' Negative times sort first, in this order, and are written at 0.
-                .wPatchChange(-3, wCh.MidiChannelN, wCh.PatchN)
+                .wPatchChange(-3, wCh.MidiChannelN, MidiApiClass.GetProgramN(wCh.MidiChannelN, wCh.PatchN))
                 .wVolume(-2, wCh.MidiChannelN, wCh.Volume)
                 .wPan(-1, wCh.MidiChannelN, wCh.Pan)
                 For Each n As ChEvent_Note_Class In util_GetChannelNotes(wCh)
@@ -391,7 +391,7 @@ Public Class ProjectClass
     Friend Function util_GetAudioEvents() As List(Of MidiEvent)
         Dim wEvents As New List(Of MidiEvent)
         For Each wCh As ChannelClass In Channels
-            wEvents.Add(New MidiEvent(-3, MidiEvent.MidiEvent_Type.Patch, wCh.MidiChannelN, 0, wCh.PatchN))
+            wEvents.Add(New MidiEvent(-3, MidiEvent.MidiEvent_Type.Patch, wCh.MidiChannelN, 0, MidiApiClass.GetProgramN(wCh.MidiChannelN, wCh.PatchN)))
             wEvents.Add(New MidiEvent(-2, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, 7, wCh.Volume))
             wEvents.Add(New MidiEvent(-1, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, 10, wCh.Pan))
             For Each n As ChEvent_Note_Class In util_GetChannelNotes(wCh)
