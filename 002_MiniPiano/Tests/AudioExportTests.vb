@@ -86,26 +86,34 @@ Public Class AudioExportTests
     End Sub
 
     <Fact>
-    Public Sub DecodeStreamCarriesTheRenderedFramesIntoTheWaveFile()
+    Public Sub DecodeModePushesTheRenderedFramesIntoTheStream()
         Dim s As DLS_Synth = OpenGmSynth(DLS_Synth.SynthMode_ENUM.SeparateStreamPerChannelDECODE)
         s.msgSetInstrument(0, s.GetInstrument_ID_byPatchN(0, 0, False, "", False))
         s.msgNoteOn(0, 64, 100)
-        Dim wFile As String = Path.GetTempFileName()
-        Dim wEnc As Integer = BASSWMA.BASS_WMA_EncodeOpenFile(44100, 2, 8192, 192000, wFile)
         Dim wRendered() As Short = Render(s, 1000)
         Dim wBuf(1999) As Short
         Assert.Equal(4000, BASSMain.BASS_ChannelGetData(s.BassStreamHandle, wBuf, 4000))
         Assert.Equal(wRendered, wBuf)
-        BASSWMA.BASS_WMA_EncodeWrite(wEnc, wBuf, 4000)
-        BASSWMA.BASS_WMA_EncodeClose(wEnc)
         s.StopSynth()
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesTheProjectSilentButWhereItsNoteSounds()
+        Util_InitChordTypeList()
+        Dim p As New ProjectClass(New MidiApiClass)
+        Dim n As New ChEvent_Note_Class(False)
+        n.NoteN = 60 : n.Stime = 2 : n.Length = 1 : n.Volume = 100
+        CType(p.Channels("0"), ChannelClass).Events.AddEvent(n)
+        Dim wFile As String = Path.GetTempFileName()
+        Assert.True(p.ExportToAudioFile(wFile))
         Dim wBytes() As Byte = File.ReadAllBytes(wFile)
         File.Delete(wFile)
-        Assert.Equal(44 + 4000, wBytes.Length)
-        Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(wBytes, 0, 4))
-        Assert.Equal(36 + 4000, BitConverter.ToInt32(wBytes, 4))
-        Assert.Equal("WAVEfmt ", Text.Encoding.ASCII.GetString(wBytes, 8, 8))
-        Assert.Equal(4000, BitConverter.ToInt32(wBytes, 40))
-        Assert.Equal(wRendered(1), BitConverter.ToInt16(wBytes, 46))
+        ' 16-bit stereo samples after the 44-byte header; at 120 BPM the note sounds from 1 s to 1.5 s.
+        Dim wSamples((wBytes.Length - 44) \ 2 - 1) As Short
+        System.Buffer.BlockCopy(wBytes, 44, wSamples, 0, wSamples.Length * 2)
+        Dim PeakBetween = Function(FromSecs As Double, ToSecs As Double) Peak(wSamples.Skip(CInt(FromSecs * 88200)).Take(CInt((ToSecs - FromSecs) * 88200)).ToArray())
+        Assert.Equal(0, PeakBetween(0, 0.95))
+        Assert.True(PeakBetween(1.05, 1.45) > 1000)
+        Assert.InRange(wSamples.Length / 88200, 1.5, 2.5)
     End Sub
 End Class
