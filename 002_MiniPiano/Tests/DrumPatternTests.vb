@@ -69,28 +69,20 @@ Public Class DrumPatternTests
     <Fact>
     Public Sub PlaybackSendsHitsOnChannel9BarAfterBar()
         Dim c As DPatternEditorControl = NewEditor()
-        Dim wLog As String = Path.GetTempFileName()
-        Environment.SetEnvironmentVariable("WINMM_LOG", wLog)
-        Dim m As New MidiApiClass
-        Try
-            Assert.True(m.OpenDevice())
-            c.Midi = m
-            AddHandler c.GetProjectBPM, Sub(ByRef wBPM As Single) wBPM = 120
-            ClickCell(c, 4, 0) ' kick (36) on the first step
-            c.StartPlayback(0)
-            Assert.True(c.isPlaying)
-            Assert.Equal(120.0!, c.wClock.BPM)
-            ' Next bar, just past its first step: the hit sounds again.
-            c.wClock.Pause()
-            c.wClock.SetTime(4.01)
-            c.tmrPlay_Tick(Nothing, Nothing)
-            c.StopPlayback()
-            Assert.False(c.isPlaying)
-        Finally
-            m.CloseDevice()
-            Environment.SetEnvironmentVariable("WINMM_LOG", Nothing)
-        End Try
-        Assert.Equal(New String() {"99 24 64", "99 24 64"}, File.ReadAllLines(wLog))
-        File.Delete(wLog)
+        Dim wLines() As String = CaptureMidi(Sub(m)
+                                                 c.Midi = m
+                                                 AddHandler c.GetProjectBPM, Sub(ByRef wBPM As Single) wBPM = 120
+                                                 ClickCell(c, 4, 0) ' kick (36) on the first step
+                                                 c.StartPlayback(0)
+                                                 Assert.True(c.isPlaying)
+                                                 Assert.Equal(120.0!, c.wClock.BPM)
+                                                 ' Next bar, just past its first step: the hit sounds again.
+                                                 c.wClock.Pause()
+                                                 c.wClock.SetTime(4.01)
+                                                 c.tmrPlay_Tick(Nothing, Nothing)
+                                                 c.StopPlayback()
+                                                 Assert.False(c.isPlaying)
+                                             End Sub)
+        Assert.Equal(New String() {"99 24 64", "99 24 64"}, wLines)
     End Sub
 End Class

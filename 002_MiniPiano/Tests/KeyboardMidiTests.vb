@@ -1,5 +1,26 @@
 Imports System.Windows.Forms
 
+Friend Module MidiLog
+    ''' <summary>
+    ''' Runs Body with an open MidiApiClass whose messages the winmm stand-in logs; returns the log.
+    ''' </summary>
+    Function CaptureMidi(ByVal Body As Action(Of MidiApiClass)) As String()
+        Dim wLog As String = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("WINMM_LOG", wLog)
+        Dim m As New MidiApiClass
+        Try
+            Assert.True(m.OpenDevice())
+            Body(m)
+        Finally
+            m.CloseDevice()
+            Environment.SetEnvironmentVariable("WINMM_LOG", Nothing)
+        End Try
+        Dim wLines() As String = File.ReadAllLines(wLog)
+        File.Delete(wLog)
+        Return wLines
+    End Function
+End Module
+
 Public Class KeyboardMidiTests
 
     <Fact>
@@ -24,22 +45,15 @@ Public Class KeyboardMidiTests
 
     <Fact>
     Public Sub NotesAndPatchesReachTheDeviceScaledByMasterVolume()
-        Dim wLog As String = Path.GetTempFileName()
-        Environment.SetEnvironmentVariable("WINMM_LOG", wLog)
-        Dim m As New MidiApiClass With {.MasterVolume = 50}
-        Try
-            Assert.True(m.OpenDevice())
-            m.NoteOn(2, 60, 100)
-            m.NoteOff(2, 60, 100)
-            ' On the percussion channel the list index 4 (TR-808) is sent as the kit's program 25.
-            m.SetChannelPatch(9, 4)
-            m.SetChannelPatch(0, 4)
-        Finally
-            m.CloseDevice()
-            Environment.SetEnvironmentVariable("WINMM_LOG", Nothing)
-        End Try
-        Assert.Equal(New String() {"92 3C 32", "82 3C 64", "C9 19", "C0 04"}, File.ReadAllLines(wLog))
-        File.Delete(wLog)
+        Dim wLines() As String = CaptureMidi(Sub(m)
+                                                 m.MasterVolume = 50
+                                                 m.NoteOn(2, 60, 100)
+                                                 m.NoteOff(2, 60, 100)
+                                                 ' On the percussion channel the list index 4 (TR-808) is sent as the kit's program 25.
+                                                 m.SetChannelPatch(9, 4)
+                                                 m.SetChannelPatch(0, 4)
+                                             End Sub)
+        Assert.Equal(New String() {"92 3C 32", "82 3C 64", "C9 19", "C0 04"}, wLines)
     End Sub
 
     <Fact>
