@@ -5,14 +5,26 @@ Friend Module MidiLog
     ''' Runs Body with an open MidiApiClass whose messages the winmm stand-in logs; returns the log.
     ''' </summary>
     Function CaptureMidi(ByVal Body As Action(Of MidiApiClass)) As String()
+        Return CaptureMidiLog(Sub()
+                                  Dim m As New MidiApiClass
+                                  Try
+                                      Assert.True(m.OpenDevice())
+                                      Body(m)
+                                  Finally
+                                      m.CloseDevice()
+                                  End Try
+                              End Sub)
+    End Function
+
+    ''' <summary>
+    ''' Runs Body while the winmm stand-in logs the messages sent to the open device; returns the log.
+    ''' </summary>
+    Function CaptureMidiLog(ByVal Body As Action) As String()
         Dim wLog As String = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("WINMM_LOG", wLog)
-        Dim m As New MidiApiClass
         Try
-            Assert.True(m.OpenDevice())
-            Body(m)
+            Body()
         Finally
-            m.CloseDevice()
             Environment.SetEnvironmentVariable("WINMM_LOG", Nothing)
         End Try
         Dim wLines() As String = File.ReadAllLines(wLog)
@@ -68,5 +80,21 @@ Public Class KeyboardMidiTests
         Assert.Equal("Acoustic Grand Piano", m.GetPatchCaption(False, 0))
         Assert.Equal("TR-808", m.GetPatchCaption(True, 4))
         Assert.Equal("", m.GetPatchCaption(True, 9))
+    End Sub
+
+    <Fact>
+    Public Sub ChannelVolumeAndPanBarsReachTheDeviceAtOnce()
+        Dim frm As New frmMain
+        frm.Show()
+        Try
+            Dim wLines() As String = CaptureMidiLog(Sub()
+                                                        frm.BtnChannel2.PerformClick()
+                                                        frm.TrackBar1.Value = 50
+                                                        frm.TrackBar2.Value = 0
+                                                    End Sub)
+            Assert.Equal({"B1 07 40", "B1 0A 00"}, wLines)
+        Finally
+            frm.Close()
+        End Try
     End Sub
 End Class

@@ -168,4 +168,9 @@ Public Class ProjectTests
         Dim wNotes = l.Skip(30).Select(Function(e) e.BeatN & If(e.IsNoteOnEvent, "+", "-") & e.MidiChannel & ":" & e.Data(1))
         Assert.Equal("0+9:38 1-9:38 1+0:60 3-0:60 3+0:62 4-0:62", String.Join(" ", wNotes))
     End Sub
+
+    <Fact>
+    Public Sub TimeCaptionTruncatesTheSeconds()
+        Assert.Equal({"00:59", "01:00", "01:59"}, {59.6, 60.2, 119.7}.Select(Function(t) Util_Class.Get_MMSS_Caption(t)).ToArray)
+    End Sub
 End Class

@@ -69,7 +69,7 @@ Class Util_Class
     Public Shared Function Get_MMSS_Caption(ByVal Seconds As Double, _
             Optional ByVal DisplayHH As Boolean = False) As String
         Dim wM As Integer = Int(Seconds / 60)
-        Dim wS As Integer = Seconds - (wM * 60)
+        Dim wS As Integer = Int(Seconds - (wM * 60))
         Dim wHH As String = ""
         If DisplayHH Then
             wHH = ".0"

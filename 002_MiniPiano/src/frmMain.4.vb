@@ -126,6 +126,7 @@ Partial Public Class frmMain
 		
 		Dim wChnl As ChannelClass = util_GetSelectedChannelOBJ
 		wChnl.Volume = TrackBar1.Value * 1.27
+		ActiveProject.MidiOutput.SetChannelVolume(wChnl.MidiChannelN, wChnl.Volume)
 		LabelChannelVolume.Text = Trim(Str(TrackBar1.Value)) & "%"
 	End Sub
 	
@@ -134,6 +135,7 @@ Partial Public Class frmMain
 		
 		Dim wChnl As ChannelClass = util_GetSelectedChannelOBJ
 		wChnl.Pan = TrackBar2.Value * 0.635
+		ActiveProject.MidiOutput.SetChannelPan(wChnl.MidiChannelN, wChnl.Pan)
 		' w runs from -100 (full left) to +100 (full right). For example, slider 0 gives "100%
 		' Left" and slider 200 gives "100% Right". Only a stored pan of exactly 64 is shown as
 		' centre.
@@ -650,7 +652,7 @@ Partial Public Class frmMain
 		
 		OpenFileDialog1.FileName = ""
 		OpenFileDialog1.AddExtension = True
-		OpenFileDialog1.DefaultExt = Replace$("*.lpiano", ".", "")
+		OpenFileDialog1.DefaultExt = Replace$("*.lpiano", "*.", "")
 		OpenFileDialog1.Filter = "Little Piano Project|**.lpiano"
 		OpenFileDialog1.RestoreDirectory = True
 		OpenFileDialog1.CheckFileExists = True
@@ -695,7 +697,7 @@ Partial Public Class frmMain
 		BtnStop_Click(Nothing, Nothing)
 		SaveFileDialog1.Title = "Save As..."
 		SaveFileDialog1.AddExtension = True
-		SaveFileDialog1.DefaultExt = Replace$("*.lpiano", ".", "")
+		SaveFileDialog1.DefaultExt = Replace$("*.lpiano", "*.", "")
 		SaveFileDialog1.Filter = "Little Piano Project|**.lpiano"
 		SaveFileDialog1.RestoreDirectory = True
 		
