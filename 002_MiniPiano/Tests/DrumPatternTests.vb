@@ -67,6 +67,15 @@ Public Class DrumPatternTests
     End Sub
 
     <Fact>
+    Public Sub SaveReplacesCharactersAFileNameCannotHold()
+        Dim c As DPatternEditorControl = NewEditor()
+        c.DefaultName = "Rock/Pop"
+        Assert.True(c.SaveFile())
+        Assert.True(File.Exists(Path.Combine(c.SavePath, "Rock Pop.xml")))
+        Assert.Equal("Rock Pop", c.DefaultName)
+    End Sub
+
+    <Fact>
     Public Sub PlaybackSendsHitsOnChannel9BarAfterBar()
         Dim c As DPatternEditorControl = NewEditor()
         Dim wLines() As String = CaptureMidi(Sub(m)

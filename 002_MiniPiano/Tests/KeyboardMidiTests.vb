@@ -97,4 +97,24 @@ Public Class KeyboardMidiTests
             frm.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ChosenDeviceIsKeptAndEveryChannelSetupIsSentAgain()
+        Dim frm As New frmMain
+        frm.Show()
+        Try
+            Dim c As New frmConfig
+            c.Show()
+            c.ListDevices.SelectedIndex = 1
+            c.BtnOK.PerformClick()
+            c.Close()
+            Assert.Equal(0, Global_MidiOutputObj.DeviceID)
+            Dim wLines() As String = CaptureMidiLog(Sub() ActiveProject.SetupMidiOutputDevice())
+            Assert.Equal(30, wLines.Length) ' patch, volume and pan of the ten channels
+            Assert.Equal({"C0 00", "B0 07 64", "B0 0A 40"}, wLines.Take(3))
+        Finally
+            Global_MidiOutputObj.DeviceID = -1
+            frm.Close()
+        End Try
+    End Sub
 End Class

@@ -1,3 +1,5 @@
+Imports System.Windows.Forms
+
 Public Class MainFormTests
     <Fact>
     Public Sub StartShowsPresetsChordsChannelAndPatterns_AndOpensAProject()
@@ -21,6 +23,44 @@ Public Class MainFormTests
             Assert.Equal("96", frm.LabelTempo.Text)
             Assert.Equal(5, frm.ListBox1.SelectedIndex)
             Assert.Contains(Path.GetFileNameWithoutExtension(wFile), frm.Text)
+        Finally
+            ActiveProject.FileChanged = False
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NotesOnlyPresetMapsTheZRowToNotesAndDisablesTheChords()
+        Dim frm As New frmMain
+        frm.Show()
+        Try
+            frm.ComboKeyboarPresets.SelectedIndex = 1
+            Assert.Equal(60, CType(ActiveProject.KeyboardSetup.GetKeyEvent(44), ChEvent_Note_Class).MidiNoteN)
+            Assert.False(frm.BtnChord1.Enabled)
+            frm.ComboKeyboarPresets.SelectedIndex = 0
+            Assert.IsType(Of ChEvent_Chord_Class)(ActiveProject.KeyboardSetup.GetKeyEvent(44))
+            Assert.True(frm.BtnChord1.Enabled)
+        Finally
+            ActiveProject.FileChanged = False
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChordPopupChangesTheSlotCaptionAndTheNotesItsKeyPlays()
+        Dim frm As New frmMain
+        frm.Show()
+        Try
+            Dim wMenu As ContextMenu = GetType(frmMain).GetField("mnuChordSelection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)
+            wMenu.Tag = "1" ' as BtnChord1_Click sets it before it opens the popup
+            wMenu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = "Minor (m)").MenuItems(2).PerformClick()
+            Assert.Equal("Dm", frm.LblChord1.Text)
+            Dim f As IMessageFilter = ActiveProject.KeyboardInput
+            Dim wLines() As String = CaptureMidiLog(Sub()
+                                                        f.PreFilterMessage(Message.Create(IntPtr.Zero, &H100, New IntPtr(&H5A), IntPtr.Zero))
+                                                        f.PreFilterMessage(Message.Create(IntPtr.Zero, &H101, New IntPtr(&H5A), IntPtr.Zero))
+                                                    End Sub)
+            Assert.Equal({"90 26 64", "90 29 64", "90 2D 64", "80 26 64", "80 29 64", "80 2D 64"}, wLines) ' D F A
         Finally
             ActiveProject.FileChanged = False
             frm.Close()

@@ -177,6 +177,7 @@ Public Class DPatternEditorControl
     Friend Function SaveFile() As Boolean
         If DefaultName = "" Then DefaultName = InputBox("Name of the drum pattern", "Save drum pattern", DefaultName)
         If DefaultName = "" Then Return False
+        DefaultName = Util_Class.FixFileName(DefaultName)
         File.WriteAllText(Path.Combine(SavePath, DefaultName & FileExtension), GetXMLString)
         wChanged = False
         RaiseEvent FileSaved()
