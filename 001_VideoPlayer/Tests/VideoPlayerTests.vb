@@ -45,6 +45,28 @@ Public Class VideoPlayerTests
             Threading.Thread.Sleep(30)
             CallPrivate(frm, "Timer_Events_Tick", Nothing, EventArgs.Empty)
             Assert.Equal("One", frm.TextBox1.Text)
+
+            ' A video with no script of its own plays on, without the last video's events.
+            Dim wPlain As String = Path.Combine(Path.GetDirectoryName(wVideo), "plain.wmv")
+            File.WriteAllText(wPlain, "")
+            CallPrivate(frm, "LoadFile", wPlain)
+            Threading.Thread.Sleep(30)
+            CallPrivate(frm, "Timer_Events_Tick", Nothing, EventArgs.Empty)
+            Assert.Equal(WMPLib.WMPPlayState.wmppsPlaying, frm.PlayerControl.playState)
+            Assert.Equal("", frm.TextBox1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartLoadsTheVideoNamedByTheFirstOfSeveralArguments()
+        Dim wVideo As String = Path.Combine(Path.GetTempPath(), "my video " & Guid.NewGuid().ToString("N") & ".wmv")
+        File.WriteAllText(wVideo, "")
+        ' The command line as the application reads it: the path, which holds spaces, then one more.
+        Dim wApp As Object = GetType(frmMain).Assembly.GetType("VideoPlayer.My.MyProject").GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        wApp.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(wApp, New List(Of String)({wVideo, "extra"}).AsReadOnly())
+        Using frm As New frmMain
+            CallPrivate(frm, "frmMain_Load", Nothing, EventArgs.Empty)
+            Assert.Equal(wVideo, frm.PlayerControl.URL)
         End Using
     End Sub
 

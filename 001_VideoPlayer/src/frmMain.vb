@@ -22,8 +22,6 @@ Public Class frmMain
             End If
         Next
 
-        FileName = Command()
-
         If FileIO.FileSystem.FileExists(FileName) Then
             LoadFile(FileName)
         End If
@@ -84,6 +82,7 @@ Public Class frmMain
         ' The script sits beside the video with the same base name, so "lesson.wmv" pairs with
         ' "lesson.videoscript".
         Dim ScriptFile As String = System.IO.Path.GetDirectoryName(FileName) & "\" & System.IO.Path.GetFileNameWithoutExtension(FileName) & ".videoscript"
+        Events = Nothing
         If FileIO.FileSystem.FileExists(ScriptFile) Then
             Events = MainModule.LoadFile(ScriptFile)
         End If

@@ -115,5 +115,18 @@ Public Class AudioExportTests
         Assert.Equal(0, PeakBetween(0, 0.95))
         Assert.True(PeakBetween(1.05, 1.45) > 1000)
         Assert.InRange(wSamples.Length / 88200, 1.5, 2.5)
+
+        ' Twelve notes at once clip the mix to full scale, also in the tail whose level is measured.
+        For i As Integer = 1 To 12
+            Dim c As New ChEvent_Note_Class(False)
+            c.NoteN = 60 : c.Stime = 2 : c.Length = 1 : c.Volume = 100
+            CType(p.Channels("1"), ChannelClass).Events.AddEvent(c)
+        Next
+        Assert.True(p.ExportToAudioFile(wFile))
+        wBytes = File.ReadAllBytes(wFile)
+        File.Delete(wFile)
+        ReDim wSamples((wBytes.Length - 44) \ 2 - 1)
+        System.Buffer.BlockCopy(wBytes, 44, wSamples, 0, wSamples.Length * 2)
+        Assert.Contains(Short.MinValue, wSamples)
     End Sub
 End Class

@@ -1,6 +1,31 @@
 Imports System.Windows.Forms
 
 Public Class MainFormTests
+    ' Answers the modal dialogs that the next call opens, from a timer that ticks inside their
+    ' modal loops: types Typed into the first dialog's text box when given, then clicks the
+    ' button of each caption in turn.
+    Private Shared Sub AnswerDialogs(ByVal Typed As String, ParamArray Captions() As String)
+        Dim wSteps As New Queue(Of String)(Captions)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToArray()
+                                   Dim wAll As Control() = AllControls(f).ToArray()
+                                   Dim b As Button = wAll.OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = wSteps.Peek())
+                                   If b Is Nothing Then Continue For
+                                   If Typed IsNot Nothing Then wAll.OfType(Of TextBox).First().Text = Typed : Typed = Nothing
+                                   wSteps.Dequeue()
+                                   If wSteps.Count = 0 Then t.Dispose()
+                                   b.PerformClick()
+                                   Exit For
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    Private Shared Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
     <Fact>
     Public Sub StartShowsPresetsChordsChannelAndPatterns_AndOpensAProject()
         Dim frm As New frmMain
@@ -61,6 +86,28 @@ Public Class MainFormTests
                                                         f.PreFilterMessage(Message.Create(IntPtr.Zero, &H101, New IntPtr(&H5A), IntPtr.Zero))
                                                     End Sub)
             Assert.Equal({"90 26 64", "90 29 64", "90 2D 64", "80 26 64", "80 29 64", "80 2D 64"}, wLines) ' D F A
+        Finally
+            ActiveProject.FileChanged = False
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ACancelledSaveKeepsTheChangesAndATempoThatIsNotANumberIsIgnored()
+        Dim frm As New frmMain
+        frm.Show()
+        Try
+            Dim p As ProjectClass = ActiveProject
+            p.BPM = 100
+            ' New, Yes to saving the changes, then Cancel in the Save As dialog: nothing is lost.
+            AnswerDialogs(Nothing, "Yes", "Cancel")
+            frm.MnuNewFile.PerformClick()
+            Assert.Same(p, ActiveProject)
+            Assert.True(p.FileChanged)
+
+            AnswerDialogs("abc", "OK")
+            GetType(frmMain).GetMethod("LabelTempo_DoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, EventArgs.Empty})
+            Assert.Equal(100.0F, p.BPM)
         Finally
             ActiveProject.FileChanged = False
             frm.Close()

@@ -142,6 +142,10 @@ Public Class ProjectTests
         Dim wChord As New ChEvent_Chord_Class(p.KeyboardChordSettings(0), 4)
         wChord.Stime = 2 : wChord.Length = 1
         Ch(p, "1").Events.AddEvent(wChord)
+        ' 0.1 beat is 19.2 ticks: these notes land on ticks 0, 19, 38 and 58 (58 - 38 = 20, hex 14).
+        For k As Integer = 0 To 3
+            Ch(p, "2").Events.AddEvent(Note(60 + k, k / 10, 1))
+        Next
         Dim wFile As String = Path.GetTempFileName()
         p.ExportToMidiFile(wFile)
         Dim wHex As String = BitConverter.ToString(File.ReadAllBytes(wFile))
@@ -154,6 +158,7 @@ Public Class ProjectTests
         For Each wOn As String In {"91-30-64", "91-34-64", "91-37-64"}
             Assert.Contains(wOn, wHex)
         Next
+        Assert.Contains("13-92-3D-64-13-92-3E-64-14-92-3F-64", wHex)
     End Sub
 
     <Fact>

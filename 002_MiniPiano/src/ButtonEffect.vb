@@ -14,8 +14,8 @@ Public Class ButtonEffect
       ForeColor = OriginalForeColor
     Else
       ' Remember the enabled colors here so re-enabling restores them after the gray disabled
-      ' look.
-      OriginalBackColor = BackColor
+      ' look. While hovering, the back color saved on enter is the enabled one.
+      If MouseHover Then MouseHover = False Else OriginalBackColor = BackColor
       OriginalForeColor = ForeColor
       BackColor = Color.LightGray
       ForeColor = Color.DarkGray

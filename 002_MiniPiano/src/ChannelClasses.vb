@@ -235,7 +235,7 @@ Public Class ChordPlayerClass
       wTime = STime + ChordTime
     End If
 
-    If wTime = -1 Then
+    If MusicTime = -1 And ChordTime = -1 Then
       Throw New ArgumentException("Both arguments are empty")
     End If
 

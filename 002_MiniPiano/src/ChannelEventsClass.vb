@@ -164,6 +164,8 @@ Public Class ChannelEventsClass
       Dim wCount As Integer = EndIndex - StartIndex
       If wCount > 0 Then
         EventsList.RemoveRange(StartIndex, wCount)
+        ' The cursor moves back by the events removed before it.
+        If SeekIndex > StartIndex Then SeekIndex -= Math.Min(wCount, SeekIndex - StartIndex)
       End If
     End If
 

@@ -80,7 +80,7 @@ Public Class KeyboardSetupClass
     Public Sub CfgClearSetup()
         SyncLock SyncObj
             Dim I As Integer
-            For I = 0 To Me.KeysEvent.GetUpperBound(0) - 1
+            For I = 0 To Me.KeysEvent.GetUpperBound(0)
                 Me.KeysEvent(I) = Nothing
             Next I
         End SyncLock

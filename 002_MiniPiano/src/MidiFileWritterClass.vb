@@ -256,8 +256,9 @@ Public Class MidiFileWritterClass
                 ' Negative times sort first and are clamped here, so no delta is negative.
                 If Evn.Stime < 0 Then Evn.Stime = 0
                 ' Stime is in quarter notes. For example, 1.5 beats after the previous event at
-                ' PPQN 192 gives a delta of 288 ticks.
-                tmpN = (Evn.Stime - stimeCounter) * PPQN
+                ' PPQN 192 gives a delta of 288 ticks. Each time is rounded to ticks on its own, so
+                ' the rounding of one delta does not carry into the next.
+                tmpN = CInt(Evn.Stime * PPQN) - CInt(stimeCounter * PPQN)
                 TrackIndex += WriteVLengthValue(tmpN, wArray, TrackIndex)
                 For J = 0 To Evn.DataBytesLength
                     wArray(TrackIndex) = Evn.DataBytes(J)

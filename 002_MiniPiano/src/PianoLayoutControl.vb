@@ -194,6 +194,7 @@ Public Class PianoLayoutControl
         Else
             e.Graphics.DrawRectangle(System.Drawing.Pens.Black, 0, 0, ClientSize.Width - 1, ClientSize.Height - 1)
         End If
+        WhiteKeyBrushP.Dispose() : BlackKeyBrush.Dispose()
     End Sub
 
     ''' <summary>

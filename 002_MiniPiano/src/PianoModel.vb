@@ -425,6 +425,7 @@ Public Class ExportToAudio
         ' folder.
         If Not File.Exists(DLSFullpath) Then DLSFullpath = Util_Class.GetAbsolutePath("{sys}\drivers\gm.dls")
         If wDLSSynth.Open_DLSFile(DLSFullpath) = 0 Then
+            BASSWMA.BASS_WMA_EncodeClose(result)
             Return False
         End If
         Dim LastBufferedBeatN As Double = 0
@@ -501,7 +502,7 @@ Public Class ExportToAudio
             ' channel over half the beat. Below 1024, against a 16-bit full scale of 32767,
             ' the tail counts as silent.
             For p As Integer = 0 To QuantBufferSize Step 2
-                total += Math.Abs(Buffer(p))
+                total += Math.Abs(CInt(Buffer(p)))
             Next
             total = total \ (QuantBufferSize \ 2)
             BASSWMA.BASS_WMA_EncodeWrite(result, Buffer, QuantBufferSize * 4)

@@ -28,7 +28,7 @@ Public Class RiffParserClass
     End Structure
     Private Structure OrderStruct
         Dim ChunkI As Integer
-        Dim EndPos As Integer
+        Dim EndPos As Long
     End Structure
     '------------------------------------------
     Class ChunkInfoCLASS
@@ -83,7 +83,7 @@ Public Class RiffParserClass
             ' Pinned so that DataPtr stays valid for every pointer read and write below.
             gh = GCHandle.Alloc(FileData, GCHandleType.Pinned)
             DataPtr = gh.AddrOfPinnedObject
-            FileLength = UBound(FileData)
+            FileLength = FileData.Length
             FileOpened = True
         Catch ex As Exception
             Return False
@@ -96,6 +96,8 @@ Public Class RiffParserClass
     '--------------
     Sub CloseFile()
         If ff <> -1 Then FileClose(ff)
+        If gh.IsAllocated Then gh.Free()
+        FileOpened = False
     End Sub
     '-----------------
     Sub ParseFile()
@@ -150,18 +152,18 @@ Public Class RiffParserClass
                         ' Containers do not skip their data: FilePos stays just after the form
                         ' type, so the next pass reads the first child chunk. EndPos marks where
                         ' the container ends.
-                        OrderList(OrderI).EndPos = ChunkList(ci).Data_FilePos + ChunkList(ci).AlignedDataSize
+                        OrderList(OrderI).EndPos = CLng(ChunkList(ci).Data_FilePos) + ChunkList(ci).AlignedDataSize
                     Case "LIST"
                         ChunkList(ci).ExtraData = "1234"
                         util_ReadFile_ToString(ChunkList(ci).ExtraData)
                         Call INC_OrderI()
                         OrderList(OrderI).ChunkI = ci
-                        OrderList(OrderI).EndPos = ChunkList(ci).Data_FilePos + ChunkList(ci).AlignedDataSize
+                        OrderList(OrderI).EndPos = CLng(ChunkList(ci).Data_FilePos) + ChunkList(ci).AlignedDataSize
                     Case Else
 
                         ' Skips the data plus the pad byte, so the next read lands on the next
                         ' header.
-                        NewPos = ChunkList(ci).Data_FilePos + ChunkList(ci).AlignedDataSize
+                        NewPos = CLng(ChunkList(ci).Data_FilePos) + ChunkList(ci).AlignedDataSize
                         FilePos = NewPos
                 End Select
 
@@ -207,7 +209,7 @@ Public Class RiffParserClass
         ldata = ("1234")
         On Error GoTo Err
         util_ReadFile_ToString(ldata)
-        util_ReadFile_ToInt(dataSize)
+        If Not util_ReadFile_ToInt(dataSize) Then Return -1
         ' A size at or above 2^31 reads as negative and ends the parse.
         If dataSize < 0 Then Return -1
         ChunkI = AddNewChunk()

@@ -36,6 +36,7 @@ Class Util_Class
                 Application.DoEvents()
                 wXMLRd.Read()
             End While
+            If wXMLRd.EOF Then Throw New Xml.XmlException("Root element not found")
         Catch ex As Exception
             MsgBox("Error: Root element not found")
             Return False

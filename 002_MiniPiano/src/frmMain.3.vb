@@ -203,6 +203,7 @@ Partial Public Class frmMain
         ' lighter on blue.
         Dim wPen2 As New Pen(Color.FromArgb(255, wColor.R + 40, wColor.G + 40, wColor.B + 30))
         e.Graphics.DrawRectangle(wPen2, PanelBigButtons.Left + 1, PanelBigButtons.Top + 1, PanelBigButtons.ClientRectangle.Width - 1, PanelBigButtons.ClientRectangle.Height - 1)
+        wPen.Dispose() : wPen2.Dispose()
 
     End Sub
 
@@ -220,6 +221,7 @@ Partial Public Class frmMain
         ' Width and height are reduced by 1 because DrawRectangle draws one pixel past them, which
         ' would push the right and bottom edges outside the client area.
         e.Graphics.DrawRectangle(wPen, 0, 0, wSender.ClientRectangle.Width - 1, wSender.ClientRectangle.Height - 1)
+        wPen.Dispose()
 
     End Sub
 

@@ -199,6 +199,7 @@ Partial Public Class frmMain
 		Dim g As Graphics = l.CreateGraphics
 		
 		Dim wSize As SizeF = g.MeasureString(l.Text, l.Font)
+		g.Dispose()
 		Dim p As Point
 		' X is the right end of the centred caption, so the menu opens just after the text.
 		p.X = CInt((l.Width / 2) + (wSize.Width / 2))
@@ -217,9 +218,9 @@ Partial Public Class frmMain
 					LblChord1.MouseEnter, LblChord2.MouseEnter, LblChord3.MouseEnter, LblChord4.MouseEnter, _
 					LblChord5.MouseEnter, LblChord6.MouseEnter, LblChord7.MouseEnter
 		Dim l As System.Windows.Forms.Label = sender
-		Dim ft As System.Drawing.Font
-		ft = New System.Drawing.Font(l.Font, FontStyle.Bold Or FontStyle.Underline)
-		l.Font = ft
+		Dim ft As System.Drawing.Font = l.Font
+		l.Font = New System.Drawing.Font(ft, FontStyle.Bold Or FontStyle.Underline)
+		ft.Dispose()
 		
 	End Sub
 	
@@ -231,9 +232,9 @@ Partial Public Class frmMain
 					LblChord5.MouseLeave, LblChord6.MouseLeave, LblChord7.MouseLeave
 		
 		Dim l As System.Windows.Forms.Label = sender
-		Dim ft As System.Drawing.Font
-		ft = New System.Drawing.Font(l.Font, FontStyle.Bold)
-		l.Font = ft
+		Dim ft As System.Drawing.Font = l.Font
+		l.Font = New System.Drawing.Font(ft, FontStyle.Bold)
+		ft.Dispose()
 		
 	End Sub
 	
@@ -281,6 +282,7 @@ Partial Public Class frmMain
 		Dim g As Graphics = b.CreateGraphics
 		
 		Dim wSize As SizeF = g.MeasureString(b.Text, b.Font)
+		g.Dispose()
 		Dim p As Point
 		p.X = CInt((b.Width / 2) + (wSize.Width / 2))
 		p.Y = 0
@@ -620,9 +622,8 @@ Partial Public Class frmMain
 			Handles LabelTempo.DoubleClick
 		Dim ris As String
 		ris = InputBox("Please insert the new tempo", "Change tempo", ActiveProject.BPM)
-		' An empty answer, including Cancel, leaves the tempo unchanged. Non-numeric input makes
-		' CSng throw.
-		If Not ris = "" Then
+		' An empty answer, including Cancel, or one that is not a number leaves the tempo unchanged.
+		If IsNumeric(ris) Then
 			ActiveProject.BPM = CSng(ris)
 		End If
 		
@@ -664,14 +665,14 @@ Partial Public Class frmMain
 	End Sub
 	
 	''' <summary>
-	''' Returns False only when the user chooses Cancel. Yes and No both let the caller continue.
+	''' Returns False when the user chooses Cancel, or chooses Yes and the project is not saved.
 	''' </summary>
 	Private Function Util_ConfirmIfChanged() As Boolean
 		If ActiveProject.FileChanged Then
 			Select Case MsgBox("The project has changed, save changes ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel)
 				Case MsgBoxResult.Yes
 					MnuSave_Click(Nothing, Nothing)
-					Return True
+					Return Not ActiveProject.FileChanged
 				Case MsgBoxResult.No
 					Return True
 				Case MsgBoxResult.Cancel

@@ -50,6 +50,7 @@ Partial Public Class frmMain
         e.Graphics.FillRectangle(CType(Br, System.Drawing.Brush), 0, 0, PanelPianoLayout.Width, PanelPianoLayout.Height)
         ' Subtracting one keeps the outline's right and bottom edges inside the panel.
         e.Graphics.DrawRectangle(Pn, 0, 0, PanelPianoLayout.Width - 1, PanelPianoLayout.Height - 1)
+        Br.Dispose() : Pn.Dispose()
     End Sub
 
     Private Sub DPatternEditorControl1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DPatternEditorControl1.Load

@@ -84,7 +84,7 @@ Public Class WaveSampleInfo_Class
         If SampleUsageInfo IsNot Nothing Then
             If SampleUsageInfo.cSampleLoops Then
                 With SampleUsageInfo
-                    .ulLoopStart += 4
+                    .ulLoopStart += 3
                     For t As Integer = 0 To 3
                         Data(.ulLoopStart + .ulLoopLength + t) = Data(.ulLoopStart + t)
                     Next
