@@ -101,16 +101,25 @@ Public Class AudioExportTests
     Public Sub ExportWritesTheProjectSilentButWhereItsNoteSounds()
         Util_InitChordTypeList()
         Dim p As New ProjectClass(New MidiApiClass)
-        Dim n As New ChEvent_Note_Class(False)
-        n.NoteN = 60 : n.Stime = 2 : n.Length = 1 : n.Volume = 100
-        CType(p.Channels("0"), ChannelClass).Events.AddEvent(n)
-        Dim wFile As String = Path.GetTempFileName()
-        Assert.True(p.ExportToAudioFile(wFile))
-        Dim wBytes() As Byte = File.ReadAllBytes(wFile)
-        File.Delete(wFile)
-        ' 16-bit stereo samples after the 44-byte header; at 120 BPM the note sounds from 1 s to 1.5 s.
-        Dim wSamples((wBytes.Length - 44) \ 2 - 1) As Short
-        System.Buffer.BlockCopy(wBytes, 44, wSamples, 0, wSamples.Length * 2)
+        ' Note 60 from beat 2 to beat 3 on the channel of Key.
+        Dim AddNote = Sub(Key As String)
+                          Dim n As New ChEvent_Note_Class(False)
+                          n.NoteN = 60 : n.Stime = 2 : n.Length = 1 : n.Volume = 100
+                          CType(p.Channels(Key), ChannelClass).Events.AddEvent(n)
+                      End Sub
+        AddNote("0")
+        ' Exports the project and returns the 16-bit stereo samples after the 44-byte header.
+        Dim ExportSamples = Function() As Short()
+                                Dim wFile As String = Path.GetTempFileName()
+                                Assert.True(p.ExportToAudioFile(wFile))
+                                Dim wBytes() As Byte = File.ReadAllBytes(wFile)
+                                File.Delete(wFile)
+                                Dim wRead((wBytes.Length - 44) \ 2 - 1) As Short
+                                System.Buffer.BlockCopy(wBytes, 44, wRead, 0, wRead.Length * 2)
+                                Return wRead
+                            End Function
+        ' At 120 BPM the note sounds from 1 s to 1.5 s.
+        Dim wSamples() As Short = ExportSamples()
         Dim PeakBetween = Function(FromSecs As Double, ToSecs As Double) Peak(wSamples.Skip(CInt(FromSecs * 88200)).Take(CInt((ToSecs - FromSecs) * 88200)).ToArray())
         Assert.Equal(0, PeakBetween(0, 0.95))
         Assert.True(PeakBetween(1.05, 1.45) > 1000)
@@ -118,15 +127,8 @@ Public Class AudioExportTests
 
         ' Twelve notes at once clip the mix to full scale, also in the tail whose level is measured.
         For i As Integer = 1 To 12
-            Dim c As New ChEvent_Note_Class(False)
-            c.NoteN = 60 : c.Stime = 2 : c.Length = 1 : c.Volume = 100
-            CType(p.Channels("1"), ChannelClass).Events.AddEvent(c)
+            AddNote("1")
         Next
-        Assert.True(p.ExportToAudioFile(wFile))
-        wBytes = File.ReadAllBytes(wFile)
-        File.Delete(wFile)
-        ReDim wSamples((wBytes.Length - 44) \ 2 - 1)
-        System.Buffer.BlockCopy(wBytes, 44, wSamples, 0, wSamples.Length * 2)
-        Assert.Contains(Short.MinValue, wSamples)
+        Assert.Contains(Short.MinValue, ExportSamples())
     End Sub
 End Class
