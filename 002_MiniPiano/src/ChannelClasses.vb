@@ -399,7 +399,7 @@ Public Class ClockClass
     End Get
   End Property
 
-  Public Function Util_SecsToBPM(ByVal Secs As Double) As Double
+  Public Function Util_SecsToBeats(ByVal Secs As Double) As Double
     ' 3 seconds at 120 BPM gives 6 beats.
     Return (Secs * beatsPerSecond)
   End Function

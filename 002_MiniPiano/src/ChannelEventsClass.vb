@@ -96,7 +96,7 @@ Public Class ChannelEventsClass
 
   End Sub
 
-  Private Function privateGetNextEvent() As Object
+  Private Function PeekNextEvent() As Object
     If SeekIndex > EventsList.Count - 1 Or SeekIndex < 0 Then Return Nothing
 
     Return EventsList(SeekIndex)
@@ -105,18 +105,18 @@ Public Class ChannelEventsClass
 
   Public Function GetNextEvent() As Object
 
-    Dim z As Object = privateGetNextEvent()
+    Dim wEvent As Object = PeekNextEvent()
     ' Advances even when nothing is returned, so from -1 the next call returns the first event.
     SeekIndex += 1
-    Return z
+    Return wEvent
   End Function
 
 
   Public Function GetNextEvent_Stime() As Double
-    Dim z As Object = privateGetNextEvent()
+    Dim wEvent As Object = PeekNextEvent()
 
-    If Not z Is Nothing Then
-      Dim wItem2 As New ChEvent_Wrapper_Class(z)
+    If Not wEvent Is Nothing Then
+      Dim wItem2 As New ChEvent_Wrapper_Class(wEvent)
       Return wItem2.Stime
     Else
       ' -1 means no event, so a start time of -1 cannot be told apart from the end.

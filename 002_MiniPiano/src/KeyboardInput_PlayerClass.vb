@@ -102,11 +102,11 @@ Public Class KeyboardInput_PlayerClass
                 Me.KeyEvents(KeyN).MidiNoteN = NOBJ.MidiNoteN
                 Me.KeyEvents(KeyN).EventType = Util_EventsClass.EventTypeEnum.Note
             Case Util_EventsClass.EventTypeEnum.Chord
-                Dim [COBJ] As ChEvent_Chord_Class
+                Dim ChordOBJ As ChEvent_Chord_Class
                 Dim PlayerOBJ As ChordPlayerClass
-                [COBJ] = CType(keyEvent, ChEvent_Chord_Class)
-                PlayerOBJ = New ChordPlayerClass([COBJ], Me.Midi, Me.MidiChannelN)
-                [COBJ].Length = 1000000
+                ChordOBJ = CType(keyEvent, ChEvent_Chord_Class)
+                PlayerOBJ = New ChordPlayerClass(ChordOBJ, Me.Midi, Me.MidiChannelN)
+                ChordOBJ.Length = 1000000
                 ' The chord player shares this player's clock, so its timing follows the same time
                 ' base.
                 PlayerOBJ.wClock = Me.wClock

@@ -93,11 +93,11 @@ Public Class KeyboardInput_RecorderClass
                     NOBJ.Length = Me.wClock.CurTime - NOBJ.Stime
                     Me.eventsCol.Add(NOBJ)
                 Case Util_EventsClass.EventTypeEnum.Chord
-                    Dim [COBJ] As ChEvent_Chord_Class
-                    [COBJ] = CType(Me.KeyEvents(KeyN).EventObj, ChEvent_Chord_Class)
-                    [COBJ].Stime = Me.KeyEvents(KeyN).Stime
-                    [COBJ].Length = Me.wClock.CurTime - [COBJ].Stime
-                    Me.eventsCol.Add([COBJ])
+                    Dim ChordOBJ As ChEvent_Chord_Class
+                    ChordOBJ = CType(Me.KeyEvents(KeyN).EventObj, ChEvent_Chord_Class)
+                    ChordOBJ.Stime = Me.KeyEvents(KeyN).Stime
+                    ChordOBJ.Length = Me.wClock.CurTime - ChordOBJ.Stime
+                    Me.eventsCol.Add(ChordOBJ)
             End Select
             Me.KeyEvents(KeyN).EventObj = Nothing
         End If

@@ -38,8 +38,8 @@ Public Class KeyboardPresetClass
         Dim i As Integer
         Dim curI As Integer
         Dim endI As Integer
-        Dim curNote_midiStartnote As Integer
-        Dim tmpCol As New Stack
+        Dim contentStart As Integer
+        Dim contentStarts As New Stack
 
         i = InStr(wPresetString, "<")
         Do While i > 0
@@ -55,14 +55,14 @@ Public Class KeyboardPresetClass
                     Case LCase("row") : 'siamo a fine riga
                     Case LCase("startmidinote")
                         'punitno di inizio
-                        curNote_midiStartnote = CInt(tmpCol.Pop)
-                        curMidiStartNote = CInt(Trim(Mid(wPresetString, curNote_midiStartnote, i - curNote_midiStartnote)))
+                        contentStart = CInt(contentStarts.Pop)
+                        curMidiStartNote = CInt(Trim(Mid(wPresetString, contentStart, i - contentStart)))
                     Case LCase("keymap")
                         Dim tmpA() As String
                         Dim tmpStr As String
                         Dim chEventN As ChEvent_Note_Class
-                        curNote_midiStartnote = CInt(tmpCol.Pop)
-                        tmpA = Split(Trim(Mid(wPresetString, curNote_midiStartnote, i - curNote_midiStartnote)), " ")
+                        contentStart = CInt(contentStarts.Pop)
+                        tmpA = Split(Trim(Mid(wPresetString, contentStart, i - contentStart)), " ")
                         'assegnamo un channel event per ogni cella
                         For Each tmpStr In tmpA
                             ' Cells that are not numeric are skipped and use up no note. A numeric
@@ -81,7 +81,7 @@ Public Class KeyboardPresetClass
 
             Else
                 'item start
-                tmpCol.Push(endI + 1)
+                contentStarts.Push(endI + 1)
                 Select Case LCase(tmpS)
                     Case LCase("row") : 'siamo a inizio riga
                     Case LCase("startmidinote")

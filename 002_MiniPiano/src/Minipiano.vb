@@ -140,7 +140,7 @@ Module winMM
         Dim wMid As Short
         Dim wPid As Short
         Dim version As Integer
-        <VBFixedString(60), System.Runtime.InteropServices.MarshalAs(UnmanagedType.ByValArray, SizeConst:=60)> Public stuff() As Char
+        <VBFixedString(60), System.Runtime.InteropServices.MarshalAs(UnmanagedType.ByValArray, SizeConst:=60)> Public szPname() As Char
     End Structure
 
     Private Declare Function midiOutGetDevCaps Lib "winmm.dll" Alias "midiOutGetDevCapsA" (ByVal uDeviceID As Integer, ByRef lcaps As midioutcaps, ByVal wSize As Integer) As Integer
@@ -256,7 +256,7 @@ Module winMM
         ' mapper.
         For d = -1 To MidiDeviceNum - 1
             errval = midiOutGetDevCaps(d, midicaps, 60)
-            s1 = New String(midicaps.stuff)
+            s1 = New String(midicaps.szPname)
             MidiDeviceName(d + 1) = LTrim(RTrim(s1))
             ' The name comes from a fixed-size char buffer, so it is cut at the first null
             ' character.

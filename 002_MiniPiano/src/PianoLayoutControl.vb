@@ -108,9 +108,9 @@ Public Class PianoLayoutControl
         BlackKeysHeightPix = ClientSize.Height * vBlackKeysHeight / 100
 
         ' Width of one white key: 664 wide over 4 octaves is 664 / 28, about 23.7 pixels.
-        Dim octave_w As Double = ClientSize.Width / (7 * vTotalOctaves)
+        Dim whiteKey_w As Double = ClientSize.Width / (7 * vTotalOctaves)
 
-        Dim k_w As Double = ClientSize.Width / (7 * vTotalOctaves) - 2
+        Dim blackKey_w As Double = ClientSize.Width / (7 * vTotalOctaves) - 2
 
         Dim WhiteKeyBrushP As New LinearGradientBrush(New Point(0, 0), _
                                                         New Point(ClientSize.Width, 0), _
@@ -126,23 +126,22 @@ Public Class PianoLayoutControl
         Dim CaptionSize As SizeF
         Dim i As Integer
         Dim NText As String
-        Dim w As Integer
 
         'Pressed keys
         For n = 1 To (7 * vTotalOctaves)
             MidiNote = MidiNote + 1
 
             If MidiNotesPressed(MidiNote) Then
-                e.Graphics.FillRectangle(WhiteKeyBrushP, CInt((n - 1) * octave_w) + 1, 1, CInt(octave_w) - 1, ClientSize.Height - 2)
+                e.Graphics.FillRectangle(WhiteKeyBrushP, CInt((n - 1) * whiteKey_w) + 1, 1, CInt(whiteKey_w) - 1, ClientSize.Height - 2)
             End If
 
             ' Right edge of white key n. Black keys are centred on this line.
-            e.Graphics.DrawLine(Pens.Black, CInt(n * octave_w), 0, CInt(n * octave_w), ClientSize.Height)
+            e.Graphics.DrawLine(Pens.Black, CInt(n * whiteKey_w), 0, CInt(n * whiteKey_w), ClientSize.Height)
 
             'Caption
             NText = MidiNotesCaption(MidiNote)
             CaptionSize = e.Graphics.MeasureString(NText, Font)
-            e.Graphics.DrawString(NText, Font, Brushes.Black, CInt((n - 1) * octave_w + octave_w / 2) - CaptionSize.Width / 2, CSng(ClientSize.Height * 0.8 - CaptionSize.Height / 2))
+            e.Graphics.DrawString(NText, Font, Brushes.Black, CInt((n - 1) * whiteKey_w + whiteKey_w / 2) - CaptionSize.Width / 2, CSng(ClientSize.Height * 0.8 - CaptionSize.Height / 2))
 
             ' Multiples of 12 are C. The label is note / 12 - 1, so 24 gives "C1" and 60 gives
             ' "C4".
@@ -150,7 +149,7 @@ Public Class PianoLayoutControl
                 'Draw "C" note value
                 NText = "C" & (MidiNote / 12 - 1)
                 CaptionSize = e.Graphics.MeasureString(NText, Font)
-                e.Graphics.DrawString(NText, Font, Brushes.Gray, CInt((n - 1) * octave_w + octave_w / 2) - CaptionSize.Width / 2, ClientSize.Height - (CaptionSize.Height + 5))
+                e.Graphics.DrawString(NText, Font, Brushes.Gray, CInt((n - 1) * whiteKey_w + whiteKey_w / 2) - CaptionSize.Width / 2, ClientSize.Height - (CaptionSize.Height + 5))
             End If
 
             i = n Mod 7
@@ -169,23 +168,23 @@ Public Class PianoLayoutControl
         For n = 1 To (7 * vTotalOctaves)
             MidiNote = MidiNote + 1
 
-            w = n Mod 7
+            i = n Mod 7
 
-            If (Not (w = 0)) And (Not (w = 3)) Then
+            If (Not (i = 0)) And (Not (i = 3)) Then
                 MidiNote = MidiNote + 1
 
                 If MidiNotesPressed(MidiNote) Then
-                    e.Graphics.FillRectangle(WhiteKeyBrushP, CInt(n * octave_w - k_w / 2), 0, CInt(k_w), BlackKeysHeightPix)
+                    e.Graphics.FillRectangle(WhiteKeyBrushP, CInt(n * whiteKey_w - blackKey_w / 2), 0, CInt(blackKey_w), BlackKeysHeightPix)
                 Else
-                    e.Graphics.FillRectangle(BlackKeyBrush, CInt(n * octave_w - k_w / 2), 0, CInt(k_w), BlackKeysHeightPix)
+                    e.Graphics.FillRectangle(BlackKeyBrush, CInt(n * whiteKey_w - blackKey_w / 2), 0, CInt(blackKey_w), BlackKeysHeightPix)
                 End If
 
-                e.Graphics.DrawRectangle(Pens.Black, CInt(n * octave_w - k_w / 2), 0, CInt(k_w), BlackKeysHeightPix)
+                e.Graphics.DrawRectangle(Pens.Black, CInt(n * whiteKey_w - blackKey_w / 2), 0, CInt(blackKey_w), BlackKeysHeightPix)
 
                 'Caption
                 NText = MidiNotesCaption(MidiNote)
                 CaptionSize = e.Graphics.MeasureString(NText, Font)
-                e.Graphics.DrawString(NText, Font, Brushes.White, CInt(n * octave_w) - CaptionSize.Width / 2, CSng(BlackKeysHeightPix * 0.5 - CaptionSize.Height / 2))
+                e.Graphics.DrawString(NText, Font, Brushes.White, CInt(n * whiteKey_w) - CaptionSize.Width / 2, CSng(BlackKeysHeightPix * 0.5 - CaptionSize.Height / 2))
             End If
         Next
 

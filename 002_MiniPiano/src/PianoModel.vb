@@ -142,7 +142,7 @@ Public Class DPatternPlayerClass
             ' Zero beats per bar means no pattern is loaded, and the bar split below would
             ' divide by zero.
             If wBeatsPerBar = 0 Then Return
-            Dim quantumSecs As Double = wClock.Util_SecsToBPM(Me.HitToleranceSecs)
+            Dim quantumBeats As Double = wClock.Util_SecsToBeats(Me.HitToleranceSecs)
             Dim CurPatTime As Double = wClock.CurTime - sTime
             Dim CurBar As Integer = 0
             ' Splits elapsed beats into a bar index and a position within the bar. With 4
@@ -167,7 +167,7 @@ Public Class DPatternPlayerClass
                     PrevHitID = i : PrevHitBar = CurBar
                     ' A hit reached more than the tolerance ago, such as after a stall, is
                     ' marked as passed but stays silent rather than sounding late in a burst.
-                    If CurPatTime - h.MidiBeatN < quantumSecs Then
+                    If CurPatTime - h.MidiBeatN < quantumBeats Then
                         ' Channel 9 is the zero-based General MIDI percussion channel.
                         Midi.NoteOn(9, h.SoundN, h.Volume)
                     End If

@@ -77,16 +77,16 @@ Public Class ProjectClass
 
     ' Built as frmMain's MenuChordSelection_Click builds a chord.
     Private Shared Function util_NewChord(ByVal RootN As Integer, ByVal ChordTypeN As Integer) As ChEvent_Chord_Class
-        Dim a As New ChEvent_Chord_Class(True)
-        Dim l As String = "Fmt01:"
-        a.Caption = Get_SingleNote_Caption(RootN) & Global_ChordType(ChordTypeN).Suffix
-        a.Volume = 100
+        Dim wChord As New ChEvent_Chord_Class(True)
+        Dim wNotes As String = "Fmt01:"
+        wChord.Caption = Get_SingleNote_Caption(RootN) & Global_ChordType(ChordTypeN).Suffix
+        wChord.Volume = 100
         For Each i As Integer In Global_ChordType(ChordTypeN).Notes
-            l = l & " 0.0: " & Str(RootN + i) & " ,"
+            wNotes = wNotes & " 0.0: " & Str(RootN + i) & " ,"
         Next
-        If Strings.Right(l, 1) = "," Then l = Strings.Left(l, Len(l) - 1)
-        a.Notes = l
-        Return a
+        If Strings.Right(wNotes, 1) = "," Then wNotes = Strings.Left(wNotes, Len(wNotes) - 1)
+        wChord.Notes = wNotes
+        Return wChord
     End Function
 
     Public Property BPM() As Single

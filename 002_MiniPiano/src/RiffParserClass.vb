@@ -178,15 +178,15 @@ Public Class RiffParserClass
 
         FileOpen([of], OutFileName, OpenMode.Output)
         Dim LS As String
-        Dim Speces As Integer
+        Dim Depth As Integer
         For i As Integer = 0 To ChunkC
             ' Top-level chunks (order -1) get no indent; each level adds 4 spaces, or the depth
             ' number when OrderPrintMode is not 0.
-            Speces = ChunkList(i).order + 1
+            Depth = ChunkList(i).order + 1
             If OrderPrintMode = 0 Then
-                LS = Space(Speces * 4)
+                LS = Space(Depth * 4)
             Else
-                LS = CStr(Speces) + " "
+                LS = CStr(Depth) + " "
             End If
 
             Select Case ChunkList(i).ID

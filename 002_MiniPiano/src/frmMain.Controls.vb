@@ -244,31 +244,27 @@ Partial Public Class frmMain
 		' root, and Str() puts a leading space before positive numbers. For example, root 0 with
 		' notes {0,4,7} gives "Fmt01: 0.0:  0 , 0.0:  4 , 0.0:  7 " once the trailing comma is
 		' cut. With no notes the string stays "Fmt01:".
-		Dim t() As String = Split(mi.Tag, ":")
-		Dim x() As Integer = {CInt(t(0)), CInt(t(1))}
-		Dim a As ChEvent_Chord_Class
-		Dim l As String
-		a = New ChEvent_Chord_Class(True)
-		l = "Fmt01:"
-		a.Caption = Util_Chords.Get_SingleNote_Caption(x(1)) & Util_Chords.Global_ChordType(x(0)).Suffix
-		a.Volume = 100
-		Dim fct As Util_Chords.ChordType_Struct
-		fct = Util_Chords.Global_ChordType(x(0))
+		Dim wTag() As String = Split(mi.Tag, ":")
+		Dim wChordTypeN As Integer = CInt(wTag(0))
+		Dim wRootN As Integer = CInt(wTag(1))
+		Dim wChord As New ChEvent_Chord_Class(True)
+		Dim wNotes As String = "Fmt01:"
+		wChord.Caption = Util_Chords.Get_SingleNote_Caption(wRootN) & Util_Chords.Global_ChordType(wChordTypeN).Suffix
+		wChord.Volume = 100
+		Dim wChordType As Util_Chords.ChordType_Struct = Util_Chords.Global_ChordType(wChordTypeN)
 		
-		Dim y As Integer
-		y = x(1)
 		Dim i As Integer
-		For Each i In fct.Notes
+		For Each i In wChordType.Notes
 			
-			l = l & " 0.0: " & Str(y + i) & " ,"
+			wNotes = wNotes & " 0.0: " & Str(wRootN + i) & " ,"
 		Next i
-		If Strings.Right(l, 1) = "," Then
-			l = Strings.Left(l, Len(l) - 1)
+		If Strings.Right(wNotes, 1) = "," Then
+			wNotes = Strings.Left(wNotes, Len(wNotes) - 1)
 		End If
-		a.Notes = l
+		wChord.Notes = wNotes
 		
 		' mnuChordSelection.Tag holds the 1-based slot set when the popup was opened.
-		ActiveProject.KeyboardChordSettings(CInt(mnuChordSelection.Tag) - 1) = a
+		ActiveProject.KeyboardChordSettings(CInt(mnuChordSelection.Tag) - 1) = wChord
 		UpdateChordsCaption()
 		SelectKeyboardPreset(ActiveProject.KeyboardPreset, ActiveProject)
 	End Sub
@@ -360,13 +356,13 @@ Partial Public Class frmMain
 	
 	Private Sub BtnBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBack.Click
 		' Five seconds are converted to clock units before moving.
-		ActiveProject.Seek((ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBPM(5)))
+		ActiveProject.Seek((ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBeats(5)))
 		
 		UpdateTimeDisplay()
 	End Sub
 	
 	Private Sub BtnForward_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnForward.Click
-		ActiveProject.Seek((ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBPM(5)))
+		ActiveProject.Seek((ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBeats(5)))
 		UpdateTimeDisplay()
 	End Sub
 	
@@ -507,13 +503,13 @@ Partial Public Class frmMain
 			Exit Sub
 		End If
 		
-		Flag1 = False
+		DPatternEditorClosed = False
 		
-		' Flag1 is set to True only by the CloseButton_CLICKED handler, so it is cleared first and
-		' read after Close() to learn whether the editor actually closed. If it stays False, the
-		' list goes back to the previous pattern in pVar1 and nothing is loaded.
+		' DPatternEditorClosed is set to True only by the CloseButton_CLICKED handler, so it is
+		' cleared first and read after Close() to learn whether the editor actually closed. If it
+		' stays False, the list goes back to PrevDPatternSelection and nothing is loaded.
 		DPatternEditorControl1.Close()
-		If Flag1 Then
+		If DPatternEditorClosed Then
 			DPatternEditorControl1.LoadFromFile(w)
 			If Not isPlaying Then
 				' Auto-play of a newly loaded pattern happens only when CheckBox1 is checked and
@@ -526,18 +522,18 @@ Partial Public Class frmMain
 			ActiveProject.DrumPattern_FileName = w
 			ActiveProject.DrumPattern_XMLString = DPatternEditorControl1.GetXMLString
 		Else
-			'restore pVar1
+			'restore the previous selection
 			ListBox2_Skip_SelectedIndexChanged = True
-			ListBox2.SelectedItem = pVar1
+			ListBox2.SelectedItem = PrevDPatternSelection
 			ListBox2_Skip_SelectedIndexChanged = False
 		End If
-		' pVar1 keeps the last accepted selection, which is the target of the next restore.
-		pVar1 = ListBox2.SelectedItem
+		' PrevDPatternSelection keeps the last accepted selection, the target of the next restore.
+		PrevDPatternSelection = ListBox2.SelectedItem
 		
 	End Sub
 	
 	Private Sub DPatternEditorControl1_CloseButton_CLICKED() Handles DPatternEditorControl1.CloseButton_CLICKED
-		Flag1 = True
+		DPatternEditorClosed = True
 	End Sub
 	
 	Private Sub DPatternEditorControl1_FileChanged_Event() Handles DPatternEditorControl1.FileChanged_Event

@@ -23,14 +23,14 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub KeyInputObj_KeyPressed(ByVal KeyN As Integer) Handles KeyInputObj.KeyPressed
-        Dim e As Object
+        Dim wKeyEvent As Object
 
-        e = ActiveProject.KeyboardSetup.GetKeyEvent(KeyN)
+        wKeyEvent = ActiveProject.KeyboardSetup.GetKeyEvent(KeyN)
 
         ' Only octave-change events act here. Any other event type bound to the key is ignored.
-        Select Case Util_EventsClass.GetEventType(e)
+        Select Case Util_EventsClass.GetEventType(wKeyEvent)
             Case Util_EventsClass.EventTypeEnum.Input_OctaveChange
-                Dim NTChg As MiscEvent_ChangeOctave = e
+                Dim NTChg As MiscEvent_ChangeOctave = wKeyEvent
                 If NTChg.Target = MiscEvent_ChangeOctave.TargetEnum.Notes Then
                     ActiveProject.KeyboardSetup.NotesOctave = NTChg.Octave
                 Else

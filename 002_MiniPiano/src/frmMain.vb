@@ -144,9 +144,9 @@ Partial Class frmMain
     ''' reaching the form.
     ''' </summary>
     Dim WithEvents project As ProjectClass             ' Project that contains Midi Devices, Input Device and Channels
-    Dim Flag1 As Boolean
+    Dim DPatternEditorClosed As Boolean
 
-    Dim pVar1 As Object
+    Dim PrevDPatternSelection As Object
 
     ' Shareware Dialog
     Dim wSharewareDialog As frmSharewareDialog

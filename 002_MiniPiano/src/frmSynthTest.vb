@@ -2,13 +2,9 @@ Imports System.Threading
 Partial Public Class frmSynthTest
 
 
-    Dim s As DLS.DLS_Synth
+    Dim Synth As DLS.DLS_Synth
 
     Private Sub BtnTestSpeed_Click(sender As System.Object, e As System.EventArgs) Handles btnTestSpeed.Click
-
-        Static t As Boolean
-
-        If Not t Then t = True
 
         Thread.CurrentThread.Priority = Threading.ThreadPriority.AboveNormal
 
@@ -18,26 +14,26 @@ Partial Public Class frmSynthTest
         Const BufferCount As Integer = 14 / SizeScale
 
         ' Stop the old synth before replacing it.
-        If s IsNot Nothing Then s.StopSynth()
+        If Synth IsNot Nothing Then Synth.StopSynth()
 
-        s = New DLS.DLS_Synth(16, DLS.DLS_Synth.SynthMode_ENUM.RenderInt16Array)
+        Synth = New DLS.DLS_Synth(16, DLS.DLS_Synth.SynthMode_ENUM.RenderInt16Array)
 
-        s.Open_DLSFile("C:\Windows\System32\drivers\gm.dls")
+        Synth.Open_DLSFile("C:\Windows\System32\drivers\gm.dls")
 
         For N As Integer = 0 To 15
 
             ' Index 9 is the General MIDI percussion channel, so it gets no instrument or chord.
             If N <> 9 Then
 
-                s.msgSetInstrument(N, s.GetInstrument_ID_byPatchN(0, 26 + N, False, "", False))
+                Synth.msgSetInstrument(N, Synth.GetInstrument_ID_byPatchN(0, 26 + N, False, "", False))
 
                 For K As Integer = 0 To 2
 
                     ' Root, third and fifth of a major chord; odd channels sit an octave up, e.g.
                     ' channel 1 plays 60, 64, 67.
-                    s.msgNoteOn(N, 48 + (((N Mod 2) * 12)), 120)
-                    s.msgNoteOn(N, 52 + (((N Mod 2) * 12)), 110)
-                    s.msgNoteOn(N, 55 + (((N Mod 2) * 12)), 100)
+                    Synth.msgNoteOn(N, 48 + (((N Mod 2) * 12)), 120)
+                    Synth.msgNoteOn(N, 52 + (((N Mod 2) * 12)), 110)
+                    Synth.msgNoteOn(N, 55 + (((N Mod 2) * 12)), 100)
 
                 Next K
 
@@ -47,29 +43,29 @@ Partial Public Class frmSynthTest
 
 
         Dim buf(200000) As Int16
-        Dim t2 As Stopwatch : t2 = Stopwatch.StartNew
+        Dim wWatch As Stopwatch : wWatch = Stopwatch.StartNew
 
-        t2.Start()
+        wWatch.Start()
 
         ' Inclusive bound: 15 writes of 3150 with SizeScale 1.
         For M As Integer = 0 To BufferCount
 
-            s.WriteToBuffer(buf, WriteSize)
+            Synth.WriteToBuffer(buf, WriteSize)
 
         Next M
 
-        t2.Stop()
+        wWatch.Stop()
 
-        Label1.Text = t2.ElapsedMilliseconds.ToString
+        Label1.Text = wWatch.ElapsedMilliseconds.ToString
 
         Thread.CurrentThread.Priority = Threading.ThreadPriority.Normal
 
     End Sub
 
-    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmSynthTest_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
 
-        If s IsNot Nothing Then s.StopSynth()
+        If Synth IsNot Nothing Then Synth.StopSynth()
 
     End Sub
 End Class

@@ -188,13 +188,13 @@ Public Class DLS_Instrument_REGION
                             .ReadData_SetPosition(wI, 0)
                             .ReadData_Int16(Sample_fusOptions)
                             .ReadData_Int16(Sample_usPhaseGroup)
-                            Dim TMPTableIndex As Integer
-                            .ReadData_Int32(TMPTableIndex)
+                            Dim TMPChannel As Integer
+                            .ReadData_Int32(TMPChannel)
                             .ReadData_Int32(Sample_ulTableIndex)
-                            If TMPTableIndex < 0 Then
-                                Sample_ulChannel = CUInt(4294967296.0 + TMPTableIndex)
+                            If TMPChannel < 0 Then
+                                Sample_ulChannel = CUInt(4294967296.0 + TMPChannel)
                             Else
-                                Sample_ulChannel = CUInt(TMPTableIndex)
+                                Sample_ulChannel = CUInt(TMPChannel)
                             End If
                         End With
                     Case "rgnh" ' Regions Header
