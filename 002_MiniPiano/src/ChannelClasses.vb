@@ -401,6 +401,6 @@ Public Class ClockClass
 
   Public Function Util_SecsToBeats(ByVal Secs As Double) As Double
     ' 3 seconds at 120 BPM gives 6 beats.
-    Return (Secs * beatsPerSecond)
+    Return Secs * beatsPerSecond
   End Function
 End Class

@@ -92,25 +92,19 @@ Public Class KeyboardSetupClass
     ''' </summary>
     Public Function GetKeyEvent(ByVal KeyN As Integer) As Object
         SyncLock SyncObj
-            Dim NoteEvent As ChEvent_Note_Class
-            Dim ChordEvent As ChEvent_Chord_Class
-
             Select Case Util_EventsClass.GetEventType(Me.KeysEvent(KeyN))
 
                 Case Util_EventsClass.EventTypeEnum.Note
-                    NoteEvent = New ChEvent_Note_Class( _
+                    Return New ChEvent_Note_Class( _
                             CType(Me.KeysEvent(KeyN), ChEvent_Note_Class), Me.NotesOctave + NotesOctaveADD)
-                    Return NoteEvent
 
                 Case Util_EventsClass.EventTypeEnum.Chord
-                    ChordEvent = New ChEvent_Chord_Class( _
+                    Return New ChEvent_Chord_Class( _
                             CType(Me.KeysEvent(KeyN), ChEvent_Chord_Class), Me.ChordsOctave + ChordOctaveADD)
-                    Return ChordEvent
 
                 Case Util_EventsClass.EventTypeEnum.Input_OctaveChange
                     ' Octave-change events keep their own octave; no offset is added.
-                    Dim EventTmpObj As New MiscEvent_ChangeOctave(CType(Me.KeysEvent(KeyN), MiscEvent_ChangeOctave))
-                    Return EventTmpObj
+                    Return New MiscEvent_ChangeOctave(CType(Me.KeysEvent(KeyN), MiscEvent_ChangeOctave))
 
                 Case Else
                     Return Nothing

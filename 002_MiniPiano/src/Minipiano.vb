@@ -154,19 +154,14 @@ Module winMM
     Public MidiDeviceName(20) As String, CurMididevice As Integer = -1000
 
     Public Function MidiOpenDevice(ByRef mdev As Integer) As Boolean
-        Dim errstr As Integer, errval As Short
+        Dim errval As Short
         ' Closes any open device before opening a new one. If the open fails, CurMididevice stays
         ' at -1000.
         If CurMididevice <> -1000 Then
             MidiCloseDevice()
             CurMididevice = -1000
         End If
-        Dim mcallback As Integer = 0
-        Dim minstance As Integer = 0
-        Dim mflags As Integer = 0
-        Dim muDeviceID As Integer = mdev
-        errval = CShort(midiOutOpen(hMidiOut, muDeviceID, mcallback, minstance, mflags))
-        errstr = CInt(Str(errval))
+        errval = CShort(midiOutOpen(hMidiOut, mdev, 0, 0, 0))
         'MidiOpenDevice is used to get the handle to the midi device
         If errval <> 0 Then Return False
         CurMididevice = mdev
@@ -181,10 +176,9 @@ Module winMM
         ' example, note-on for channel 0, note 60, velocity 100 is 144 + 60*256 + 100*65536 =
         ' &H643C90.
         lmsg = MidiNoteOut * 256 + MidiEventOut
-        Dim lVelmsg As Integer = MidiVelOut * 256 * 256
-        lmsg = lmsg + lVelmsg
+        lmsg = lmsg + MidiVelOut * 256 * 256
         lMidiMessage = lmsg
-        Dim errval As Short = CShort(midiOutShortMsg(hMidiOutCopy, lmsg))
+        midiOutShortMsg(hMidiOutCopy, lmsg)
     End Sub
 
     Public Sub MidiCloseDevice()
@@ -257,7 +251,7 @@ Module winMM
         For d = -1 To MidiDeviceNum - 1
             errval = midiOutGetDevCaps(d, midicaps, 60)
             s1 = New String(midicaps.szPname)
-            MidiDeviceName(d + 1) = LTrim(RTrim(s1))
+            MidiDeviceName(d + 1) = Trim(s1)
             ' The name comes from a fixed-size char buffer, so it is cut at the first null
             ' character.
             i = InStr(MidiDeviceName(d + 1), vbNullChar)

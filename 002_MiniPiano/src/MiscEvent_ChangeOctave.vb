@@ -12,7 +12,6 @@ Public Class MiscEvent_ChangeOctave
     Private wOctave As Integer
 
     Public Sub New(ByVal Target As TargetEnum, ByVal Octave As Integer)
-        MyBase.New()
         wTarget = Target
         wOctave = Octave
     End Sub
@@ -21,7 +20,6 @@ Public Class MiscEvent_ChangeOctave
     ''' SrcObj must not be Nothing.
     ''' </summary>
     Public Sub New(ByVal SrcObj As MiscEvent_ChangeOctave)
-        MyBase.New()
         wTarget = SrcObj.Target
         wOctave = SrcObj.Octave
     End Sub

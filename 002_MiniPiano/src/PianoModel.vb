@@ -506,7 +506,7 @@ Public Class ExportToAudio
             Next
             total = total \ (QuantBufferSize \ 2)
             BASSWMA.BASS_WMA_EncodeWrite(result, Buffer, QuantBufferSize * 4)
-            If total < (1024) Then Exit For
+            If total < 1024 Then Exit For
         Next
         BASSWMA.BASS_WMA_EncodeClose(result)
         wDLSSynth.StopSynth()

@@ -118,8 +118,4 @@ Public Class PlayerClass
         Loop
     End Sub
 
-    Public Sub New()
-
-    End Sub
-
 End Class

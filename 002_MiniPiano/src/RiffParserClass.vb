@@ -106,7 +106,6 @@ Public Class RiffParserClass
         Dim NewPos As Long
 
         FilePos = 0
-        Dim ge As Long = FileLength
 
         Do While FilePos < FileLength
             Spos = FilePos
@@ -114,7 +113,7 @@ Public Class RiffParserClass
             ' Pops every container whose end is at or before the current position, so a chunk
             ' after a LIST gets the right owner. For example, a LIST with data at 12 and aligned
             ' size 20 ends at 32, and a chunk read at 32 is no longer inside it.
-            Do While Spos < ge
+            Do While Spos < FileLength
                 If OrderI <> -1 Then
                     If Spos >= OrderList(OrderI).EndPos Then
                         OrderI = OrderI - 1
@@ -141,9 +140,7 @@ Public Class RiffParserClass
                     ChunkList(ci).OwnerChunkI = -1
                 End If
 
-                Dim TT As String = ChunkList(ci).ID
-
-                Select Case TT
+                Select Case ChunkList(ci).ID
                     Case "RIFF"
                         ChunkList(ci).ExtraData = "1234"
                         util_ReadFile_ToString(ChunkList(ci).ExtraData)
@@ -174,9 +171,9 @@ Public Class RiffParserClass
     End Sub
     '-----------------------------------
     Sub Print_ParsedData(ByVal OutFileName As String, ByVal OrderPrintMode As Integer)
-        Dim [of] As Integer = FreeFile()
+        Dim fnum As Integer = FreeFile()
 
-        FileOpen([of], OutFileName, OpenMode.Output)
+        FileOpen(fnum, OutFileName, OpenMode.Output)
         Dim LS As String
         Dim Depth As Integer
         For i As Integer = 0 To ChunkC
@@ -191,9 +188,9 @@ Public Class RiffParserClass
 
             Select Case ChunkList(i).ID
                 Case "RIFF", "LIST"
-                    PrintLine([of], LS + ChunkList(i).ID + "   '" + ChunkList(i).ExtraData + "' ")
+                    PrintLine(fnum, LS + ChunkList(i).ID + "   '" + ChunkList(i).ExtraData + "' ")
                 Case Else
-                    PrintLine([of], LS + "<" + ChunkList(i).ID + ">")
+                    PrintLine(fnum, LS + "<" + ChunkList(i).ID + ">")
             End Select
 
         Next
@@ -206,7 +203,7 @@ Public Class RiffParserClass
         Dim dataSize As Integer
         Dim ChunkI As Integer
 
-        ldata = ("1234")
+        ldata = "1234"
         On Error GoTo Err
         util_ReadFile_ToString(ldata)
         If Not util_ReadFile_ToInt(dataSize) Then Return -1
@@ -244,7 +241,6 @@ Err:
     '--------------
     Public Function FindChunk(ByVal StartI As Integer, ByVal ID As String, Optional ByVal ExtraId As String = "", Optional ByVal ParentChunkI As Integer = -10) As Integer
         Dim I As Integer
-        Dim Rv As Integer = -1
         Dim Sid As String
 
         ' Only the first 4 characters are compared, matching the stored IDs.
@@ -262,7 +258,7 @@ Err:
                 End If
             End If
         Next
-        Return Rv
+        Return -1
     End Function
     '--------------
     Function IsParent(ByVal ChunkI As Integer, ByVal ParentI As Integer) As Boolean
@@ -297,9 +293,7 @@ Err:
     End Function
     '---------
     Function GetChunkDataPos(ByVal index As Integer) As Integer
-        Dim v As Integer
-        v = ChunkList(index).Data_FilePos
-        Return v
+        Return ChunkList(index).Data_FilePos
     End Function
     '----------------------
     Sub ReadAllChunkData_ToString(ByVal ChunkI As Integer, ByRef WString As String, Optional ByVal DataSize As Integer = -10000)
@@ -364,14 +358,12 @@ Err:
     End Function
     '----------------------
     Function ReadData_Structure(ByVal structureType As Type) As Object
-        Dim V As Object
         Dim Spt As IntPtr
         Try
             If Not DataRangeValid(ReadDataPostion, Marshal.SizeOf(structureType)) Then Return Nothing
             Spt = New IntPtr(DataPtr.ToInt64 + ReadDataPostion)
             ReadDataPostion += Marshal.SizeOf(structureType)
-            V = Marshal.PtrToStructure(Spt, structureType)
-            Return V
+            Return Marshal.PtrToStructure(Spt, structureType)
         Catch ex As Exception
             Return Nothing
         End Try

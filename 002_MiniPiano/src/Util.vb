@@ -5,7 +5,6 @@ Class Util_Class
     ''' <param name="RootElementName">The Root element of the XML string</param>
     Public Shared Function GetXMLString_FromOBJ(ByVal wOBJ As Object, _
             ByVal RootElementName As String) As String
-        Dim wValue As String
         Dim wStrWrtr As New System.IO.StringWriter
         Dim wXMLWrtr As New Xml.XmlTextWriter(wStrWrtr)
         wXMLWrtr.Formatting = Xml.Formatting.Indented
@@ -22,8 +21,7 @@ Class Util_Class
         End If
         wXMLWrtr.WriteEndDocument()
         wXMLWrtr.Close()
-        wValue = wStrWrtr.ToString
-        Return wValue
+        Return wStrWrtr.ToString
     End Function
     Public Shared Function LoadXMLString_ToOBJ(ByVal wOBJ As Object, _
                                             ByVal RootElementName As String, _

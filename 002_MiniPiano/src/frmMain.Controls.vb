@@ -349,20 +349,20 @@ Partial Public Class frmMain
 	End Sub
 	
 	Private Sub BtnRewind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRewind.Click
-		ActiveProject.Seek((0))
+		ActiveProject.Seek(0)
 		
 		UpdateTimeDisplay()
 	End Sub
 	
 	Private Sub BtnBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBack.Click
 		' Five seconds are converted to clock units before moving.
-		ActiveProject.Seek((ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBeats(5)))
+		ActiveProject.Seek(ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBeats(5))
 		
 		UpdateTimeDisplay()
 	End Sub
 	
 	Private Sub BtnForward_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnForward.Click
-		ActiveProject.Seek((ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBeats(5)))
+		ActiveProject.Seek(ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBeats(5))
 		UpdateTimeDisplay()
 	End Sub
 	
@@ -434,7 +434,7 @@ Partial Public Class frmMain
 			RecStartTime = ActiveProject.Clock.CurTime
 			ActiveProject.InitRecorder()
 			' Reapplies the current position after InitRecorder so the recorder starts from it.
-			ActiveProject.Seek((ActiveProject.Clock.CurTime))
+			ActiveProject.Seek(ActiveProject.Clock.CurTime)
 			
 			ResumeDPatternAfterPlayback = DPatternEditorControl1.isPlaying
 			DPatternEditorControl1.StopPlayback()
@@ -471,7 +471,7 @@ Partial Public Class frmMain
 			
 			UpdateChannelsList(ActiveProject.SelectedChannel, Nothing)
 			
-			ActiveProject.MidiOutput.SetChannelPatch((wChnl.MidiChannelN), cursel)
+			ActiveProject.MidiOutput.SetChannelPatch(wChnl.MidiChannelN, cursel)
 			ActiveProject.FileChanged = True
 		End If
 		

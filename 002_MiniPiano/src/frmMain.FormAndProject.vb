@@ -99,8 +99,6 @@ Partial Public Class frmMain
             If wFileName = "" Then wFileName = arg
         Next
 
-        Dim NewProj As Boolean = ActiveProject Is Nothing
-
         If FileIO.FileSystem.FileExists(wFileName) Then
             ' CreateNewProject has already run, so a project always exists even when this load is
             ' skipped.
@@ -209,8 +207,6 @@ Partial Public Class frmMain
 
     Private Sub PanelBigButtons_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PanelBigButtons.Paint
         'draw gradient background and border for the keyboard (Transport buttons)
-        Dim wColor As Color = Color.FromName("ControlLight")
-
         Dim wPen As New Pen(SystemColors.ControlDark)
         Dim wSender As Panel = CType(sender, Panel)
         ' The gradient spans the whole form width, so the panel shows only the part of the ramp

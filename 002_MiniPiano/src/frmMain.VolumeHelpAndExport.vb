@@ -47,7 +47,7 @@ Partial Public Class frmMain
         Dim MyLightColor As Color = Color.FromArgb(255, MyColor.R + 10, MyColor.G + 10, MyColor.B + 10)
         Dim Br As New SolidBrush(MyLightColor)
         Dim Pn As New Pen(MyDarkColor)
-        e.Graphics.FillRectangle(CType(Br, System.Drawing.Brush), 0, 0, PanelPianoLayout.Width, PanelPianoLayout.Height)
+        e.Graphics.FillRectangle(Br, 0, 0, PanelPianoLayout.Width, PanelPianoLayout.Height)
         ' Subtracting one keeps the outline's right and bottom edges inside the panel.
         e.Graphics.DrawRectangle(Pn, 0, 0, PanelPianoLayout.Width - 1, PanelPianoLayout.Height - 1)
         Br.Dispose() : Pn.Dispose()
@@ -64,9 +64,8 @@ Partial Public Class frmMain
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Try
-            Dim p As System.Diagnostics.Process
             ' A failure to start the browser is ignored.
-            p = Process.Start("http://www.vendor.example/registerLittlePiano")
+            Process.Start("http://www.vendor.example/registerLittlePiano")
         Catch ex As Exception
 
         End Try

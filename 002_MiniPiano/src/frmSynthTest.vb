@@ -31,9 +31,9 @@ Partial Public Class frmSynthTest
 
                     ' Root, third and fifth of a major chord; odd channels sit an octave up, e.g.
                     ' channel 1 plays 60, 64, 67.
-                    Synth.msgNoteOn(N, 48 + (((N Mod 2) * 12)), 120)
-                    Synth.msgNoteOn(N, 52 + (((N Mod 2) * 12)), 110)
-                    Synth.msgNoteOn(N, 55 + (((N Mod 2) * 12)), 100)
+                    Synth.msgNoteOn(N, 48 + (N Mod 2) * 12, 120)
+                    Synth.msgNoteOn(N, 52 + (N Mod 2) * 12, 110)
+                    Synth.msgNoteOn(N, 55 + (N Mod 2) * 12, 100)
 
                 Next K
 

@@ -18,17 +18,11 @@ Public Structure Art1_ConnectionBlock_Struct
     End Function
     Overrides Function ToString() As String
         Dim Text As String
-        With usSource
-            With usDestination
-                With usTransform
-                    Text = "Source     : " & System.Enum.GetName(usSource.GetType, usSource) & vbCrLf & _
-                           "Control    : " & System.Enum.GetName(usControl.GetType, usControl) & vbCrLf & _
-                           "Destination: " & System.Enum.GetName(usDestination.GetType, usDestination) & vbCrLf & _
-                           "Transform  : " & System.Enum.GetName(.GetType, usTransform) & vbCrLf & _
-                           "lScale     : " & lScale
-                End With
-            End With
-        End With
+        Text = "Source     : " & System.Enum.GetName(usSource.GetType, usSource) & vbCrLf & _
+               "Control    : " & System.Enum.GetName(usControl.GetType, usControl) & vbCrLf & _
+               "Destination: " & System.Enum.GetName(usDestination.GetType, usDestination) & vbCrLf & _
+               "Transform  : " & System.Enum.GetName(usTransform.GetType, usTransform) & vbCrLf & _
+               "lScale     : " & lScale
         Return Text
     End Function
 End Structure
@@ -105,7 +99,7 @@ Public Class WaveSampleInfo_Class
                     Case "data"
                         DataOffset = .DataOffset
                         If WaveFormat.wFormatTag = 1 Then ' PCM
-                            If WaveFormat.wBitsPerSample = 16 And SkipSampleData = 0 Then ' 16 bits per sample
+                            If WaveFormat.wBitsPerSample = 16 And Not SkipSampleData Then ' 16 bits per sample
                                 ReDim Data(.DataSize \ 2)
                                 f.ReadAllChunkData_ToInt16Array(wI, Data, -10000)
                                 Dim HiIndex As Integer = Data.GetUpperBound(0)
@@ -124,7 +118,7 @@ Public Class WaveSampleInfo_Class
         Loop
     End Sub
     Public Sub Lock()
-        If Locked = 0 Then
+        If Not Locked Then
             Handle = System.Runtime.InteropServices.GCHandle.Alloc(Data, Runtime.InteropServices.GCHandleType.Pinned)
             Locked = True
         End If
