@@ -20,7 +20,7 @@ Module MainModule
         ' The old project is deactivated before the new one is activated on the main form.
         If ActiveProject IsNot Nothing Then ActiveProject.DeactivateProject(frmMainObj)
         ActiveProject = New ProjectClass(Global_MidiOutputObj)
-        ActiveProject.KeyboardPreset = "Notes and Chords"
+        ActiveProject.KeyboardPreset = frmMain.DefaultKeyboardPreset
         ActiveProject.ActivateProject(frmMainObj)
         ' An open test form is pointed at the new project's MIDI output.
         If frmTestObj IsNot Nothing Then frmTestObj.DPatternEditorControl1.Midi = ActiveProject.MidiOutput

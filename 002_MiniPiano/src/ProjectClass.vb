@@ -392,8 +392,8 @@ Public Class ProjectClass
         Dim wEvents As New List(Of MidiEvent)
         For Each wCh As ChannelClass In Channels
             wEvents.Add(New MidiEvent(-3, MidiEvent.MidiEvent_Type.Patch, wCh.MidiChannelN, 0, MidiApiClass.GetProgramN(wCh.MidiChannelN, wCh.PatchN)))
-            wEvents.Add(New MidiEvent(-2, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, 7, wCh.Volume))
-            wEvents.Add(New MidiEvent(-1, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, 10, wCh.Pan))
+            wEvents.Add(New MidiEvent(-2, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, BASSMidiBot.MidiControlParams.MainVolume, wCh.Volume))
+            wEvents.Add(New MidiEvent(-1, MidiEvent.MidiEvent_Type.Controller, wCh.MidiChannelN, BASSMidiBot.MidiControlParams.Pan, wCh.Pan))
             For Each n As ChEvent_Note_Class In util_GetChannelNotes(wCh)
                 wEvents.Add(New MidiEvent(n.Stime, MidiEvent.MidiEvent_Type.NoteOn, wCh.MidiChannelN, n.MidiNoteN, n.Volume))
                 wEvents.Add(New MidiEvent(n.Stime + n.Length, MidiEvent.MidiEvent_Type.NoteOff, wCh.MidiChannelN, n.MidiNoteN, 0))

@@ -355,14 +355,14 @@ Partial Public Class frmMain
 	End Sub
 	
 	Private Sub BtnBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnBack.Click
-		' Five seconds are converted to clock units before moving.
-		ActiveProject.Seek(ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBeats(5))
+		' PositionJumpSECS seconds are converted to clock units before moving.
+		ActiveProject.Seek(ActiveProject.Clock.CurTime - ActiveProject.Clock.Util_SecsToBeats(PositionJumpSECS))
 		
 		UpdateTimeDisplay()
 	End Sub
 	
 	Private Sub BtnForward_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnForward.Click
-		ActiveProject.Seek(ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBeats(5))
+		ActiveProject.Seek(ActiveProject.Clock.CurTime + ActiveProject.Clock.Util_SecsToBeats(PositionJumpSECS))
 		UpdateTimeDisplay()
 	End Sub
 	
@@ -626,7 +626,7 @@ Partial Public Class frmMain
 	End Sub
 	
 	Private Sub project_FileNameChanged() Handles project.FileNameChanged
-		Me.Text = "Little Piano [" & System.IO.Path.GetFileNameWithoutExtension(ActiveProject.Filename) & "]"
+		Me.Text = AppTitle & " [" & System.IO.Path.GetFileNameWithoutExtension(ActiveProject.Filename) & "]"
 	End Sub
 	
 	Private Sub project_TempoChanged() Handles project.TempoChanged
@@ -649,8 +649,8 @@ Partial Public Class frmMain
 		
 		OpenFileDialog1.FileName = ""
 		OpenFileDialog1.AddExtension = True
-		OpenFileDialog1.DefaultExt = Replace$("*.lpiano", "*.", "")
-		OpenFileDialog1.Filter = "Little Piano Project|**.lpiano"
+		OpenFileDialog1.DefaultExt = Replace$(ProjectsExtension, "*.", "")
+		OpenFileDialog1.Filter = ProjectsDescription & "|*" & ProjectsExtension
 		OpenFileDialog1.RestoreDirectory = True
 		OpenFileDialog1.CheckFileExists = True
 		OpenFileDialog1.CheckPathExists = True
@@ -694,8 +694,8 @@ Partial Public Class frmMain
 		BtnStop_Click(Nothing, Nothing)
 		SaveFileDialog1.Title = "Save As..."
 		SaveFileDialog1.AddExtension = True
-		SaveFileDialog1.DefaultExt = Replace$("*.lpiano", "*.", "")
-		SaveFileDialog1.Filter = "Little Piano Project|**.lpiano"
+		SaveFileDialog1.DefaultExt = Replace$(ProjectsExtension, "*.", "")
+		SaveFileDialog1.Filter = ProjectsDescription & "|*" & ProjectsExtension
 		SaveFileDialog1.RestoreDirectory = True
 		
 		If SaveFileDialog1.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then

@@ -228,7 +228,7 @@ Partial Public Class frmMain
     '//When we activate a project: The form enters in the sate where it displays the project's current settings (Piano keys, instrument...)
     Public Sub ActivateProject()
 
-        Me.Text = "Little Piano [" & Path.GetFileNameWithoutExtension(ActiveProject.Filename) & "]"
+        Me.Text = AppTitle & " [" & Path.GetFileNameWithoutExtension(ActiveProject.Filename) & "]"
         With ActiveProject
 
             'Events handled for this project

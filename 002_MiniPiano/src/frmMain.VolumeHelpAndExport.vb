@@ -72,7 +72,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
-        MsgBox("Little Piano v1.1  Freeware" & vbCrLf & vbCrLf & "Copyright © 2009 John Sample", MsgBoxStyle.Information, "About")
+        MsgBox(AppTitle & " v" & AppVersion & "  Freeware" & vbCrLf & vbCrLf & "Copyright © 2009 John Sample", MsgBoxStyle.Information, "About")
     End Sub
 
     Private Sub TimerDialog_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerDialog.Tick
