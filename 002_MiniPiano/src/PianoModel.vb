@@ -494,7 +494,7 @@ Public Class ExportToAudio
         Dim QuantBufferSize As Integer = CInt(EncodeBufferSizeInBeats)
         If QuantBufferSize * 2 > Buffer.GetUpperBound(0) Then ReDim Buffer(QuantBufferSize * 2)
         ' Renders up to ten beats of tail, stopping after the first beat that is near silence.
-        For fathom As Integer = 1 To 10
+        For TailBeat As Integer = 1 To 10
             wDLSSynth.WriteToBuffer(Buffer, QuantBufferSize)
             BASSMain.BASS_ChannelGetData(wDLSSynth.BassStreamHandle, Buffer, QuantBufferSize * 4)
             Dim total As Integer = 0

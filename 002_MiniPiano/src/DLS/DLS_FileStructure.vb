@@ -3,7 +3,7 @@ Option Explicit On
 Namespace DLS
 
 
-#Region "Article 1 Connection Information - Yeah"
+#Region "Articulator (art1) Connection Information"
 Public Structure Art1_ConnectionBlock_Struct
     Public usSource As art1_Sources
     Public usControl As art1_Sources
