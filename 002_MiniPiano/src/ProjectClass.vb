@@ -75,8 +75,13 @@ Public Class ProjectClass
         Next
     End Sub
 
-    ' Built as frmMain's MenuChordSelection_Click builds a chord.
-    Private Shared Function util_NewChord(ByVal RootN As Integer, ByVal ChordTypeN As Integer) As ChEvent_Chord_Class
+    ''' <summary>
+    ''' The chord of chord type ChordTypeN on root RootN, as the chord menu sets it. Each chord-type
+    ''' note is added to the root, and Str() puts a leading space before positive numbers. For
+    ''' example, root 0 with notes {0,4,7} gives "Fmt01: 0.0:  0 , 0.0:  4 , 0.0:  7 " once the
+    ''' trailing comma is cut. With no notes the string stays "Fmt01:".
+    ''' </summary>
+    Friend Shared Function util_NewChord(ByVal RootN As Integer, ByVal ChordTypeN As Integer) As ChEvent_Chord_Class
         Dim wChord As New ChEvent_Chord_Class(True)
         Dim wNotes As String = "Fmt01:"
         wChord.Caption = Get_SingleNote_Caption(RootN) & Global_ChordType(ChordTypeN).Suffix

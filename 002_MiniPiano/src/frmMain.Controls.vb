@@ -240,31 +240,13 @@ Partial Public Class frmMain
 	
 	Private Sub MenuChordSelection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 		Dim mi As System.Windows.Forms.MenuItem = sender
-		' The menu item tag is "chordTypeIndex:rootNote". Each chord-type note is added to the
-		' root, and Str() puts a leading space before positive numbers. For example, root 0 with
-		' notes {0,4,7} gives "Fmt01: 0.0:  0 , 0.0:  4 , 0.0:  7 " once the trailing comma is
-		' cut. With no notes the string stays "Fmt01:".
+		' The menu item tag is "chordTypeIndex:rootNote".
 		Dim wTag() As String = Split(mi.Tag, ":")
 		Dim wChordTypeN As Integer = CInt(wTag(0))
 		Dim wRootN As Integer = CInt(wTag(1))
-		Dim wChord As New ChEvent_Chord_Class(True)
-		Dim wNotes As String = "Fmt01:"
-		wChord.Caption = Util_Chords.Get_SingleNote_Caption(wRootN) & Util_Chords.Global_ChordType(wChordTypeN).Suffix
-		wChord.Volume = 100
-		Dim wChordType As Util_Chords.ChordType_Struct = Util_Chords.Global_ChordType(wChordTypeN)
-		
-		Dim i As Integer
-		For Each i In wChordType.Notes
-			
-			wNotes = wNotes & " 0.0: " & Str(wRootN + i) & " ,"
-		Next i
-		If Strings.Right(wNotes, 1) = "," Then
-			wNotes = Strings.Left(wNotes, Len(wNotes) - 1)
-		End If
-		wChord.Notes = wNotes
 		
 		' mnuChordSelection.Tag holds the 1-based slot set when the popup was opened.
-		ActiveProject.KeyboardChordSettings(CInt(mnuChordSelection.Tag) - 1) = wChord
+		ActiveProject.KeyboardChordSettings(CInt(mnuChordSelection.Tag) - 1) = ProjectClass.util_NewChord(wRootN, wChordTypeN)
 		UpdateChordsCaption()
 		SelectKeyboardPreset(ActiveProject.KeyboardPreset, ActiveProject)
 	End Sub
